@@ -6,7 +6,7 @@ Public Class PublicBoard
     ''' <summary>
     ''' Default save folder (Documents\MyIMG), used only when the registry has no savepath.
     ''' </summary>
-    Dim folder As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) + "\MyIMG"
+    Dim folder As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) + IO.Path.DirectorySeparatorChar + "MyIMG"
     Dim CamID As Integer = 0
     Private BordPath As String = ""
     '鼠标位置
@@ -15,7 +15,7 @@ Public Class PublicBoard
     ''' Last cursor position in screen coordinates while dragging.
     ''' </summary>
     Dim dx As Integer, dy As Integer
-    Private Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
+    Private Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal lpOperation As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFile As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpParameters As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
     Public Function ReadRegistry2(ByVal savefolder As String) As Boolean
         Dim regField As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser
         ' The key is opened writable because the branches below call SetValue on it.
@@ -68,9 +68,9 @@ Public Class PublicBoard
     ''' </summary>
     Private Sub readXMl(ByVal xmlFileName As String)
         Try
-            If My.Computer.FileSystem.FileExists(My.Application.Info.DirectoryPath + "\" + xmlFileName) Then
+            If My.Computer.FileSystem.FileExists(My.Application.Info.DirectoryPath + IO.Path.DirectorySeparatorChar + xmlFileName) Then
                 Dim xmldoc As XmlDocument = New XmlDocument
-                xmldoc.Load(My.Application.Info.DirectoryPath + "\" + xmlFileName)
+                xmldoc.Load(My.Application.Info.DirectoryPath + IO.Path.DirectorySeparatorChar + xmlFileName)
                 Dim reader As XmlNodeReader = New XmlNodeReader(xmldoc)
                 Dim lastXmlNodeName As String = ""
                 Dim nowXmlNodeName As String = ""
@@ -92,7 +92,7 @@ Public Class PublicBoard
                 If IO.File.Exists(BordPath) Then
 
                 Else
-                    BordPath = My.Application.Info.DirectoryPath + "\Board.exe"
+                    BordPath = My.Application.Info.DirectoryPath + IO.Path.DirectorySeparatorChar + "Board.exe"
 
                 End If
 
@@ -110,7 +110,9 @@ Public Class PublicBoard
     End Sub
 
     Private Sub PublicBoard_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        ' Puts the toolbar in the bottom-right corner of the primary screen's working area.
+        ' Puts the toolbar in the bottom-right corner of the primary screen's working area; Mono
+        ' would centre it after Load while the start position stays CenterScreen.
+        Me.StartPosition = FormStartPosition.Manual
         Me.Top = Screen.PrimaryScreen.WorkingArea.Height - Me.Height
         Me.Left = Screen.PrimaryScreen.WorkingArea.Width - Me.Width
         For Each pa As Process In Process.GetProcesses()
@@ -120,7 +122,7 @@ Public Class PublicBoard
                 Return
             End If
         Next
-        Dim exepath As String = My.Application.Info.DirectoryPath + "\Scan.exe"
+        Dim exepath As String = My.Application.Info.DirectoryPath + IO.Path.DirectorySeparatorChar + "Scan.exe"
         If System.IO.File.Exists(exepath) Then
             System.Diagnostics.Process.Start(exepath)
         End If
@@ -159,7 +161,7 @@ Public Class PublicBoard
                 Return
             End If
         Next
-        Dim exepath As String = My.Application.Info.DirectoryPath + "\ShowPiece.exe"
+        Dim exepath As String = My.Application.Info.DirectoryPath + IO.Path.DirectorySeparatorChar + "ShowPiece.exe"
         If System.IO.File.Exists(exepath) Then
             System.Diagnostics.Process.Start(exepath)
         End If
@@ -262,7 +264,7 @@ Public Class PublicBoard
                 Return
             End If
         Next
-        Dim exepath As String = My.Application.Info.DirectoryPath + "\Scan.exe"
+        Dim exepath As String = My.Application.Info.DirectoryPath + IO.Path.DirectorySeparatorChar + "Scan.exe"
         If System.IO.File.Exists(exepath) Then
             System.Diagnostics.Process.Start(exepath)
         End If
@@ -362,7 +364,7 @@ Public Class PublicBoard
                 Return
             End If
         Next
-        Dim exepath As String = My.Application.Info.DirectoryPath + "\Browser.exe"
+        Dim exepath As String = My.Application.Info.DirectoryPath + IO.Path.DirectorySeparatorChar + "Browser.exe"
         If System.IO.File.Exists(exepath) Then
             System.Diagnostics.Process.Start(exepath)
         End If
