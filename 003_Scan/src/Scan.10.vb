@@ -14,8 +14,8 @@ Partial Public Class Scan
     Dim mySecCam As secondCam
     Dim 裁边间隔 As Integer
     Dim jiupian_buf_tmp() As Byte
-    Public return_val() As Integer
-    Dim return_val2() As Integer
+    Public return_val(39) As Integer
+    Dim return_val2(39) As Integer
     Dim DeviceVIDPID As String
     ''' <summary>
     ''' 放大倍数 is a percentage, kept between 5 and 400 by the zoom methods. RoateCount counts quarter
@@ -30,7 +30,7 @@ Partial Public Class Scan
     Dim 翻转角度 As Integer
     Dim secBuf() As Byte
     Public isWiseShoot As Boolean
-    Dim xxxbuf() As Integer
+    Dim xxxbuf(39) As Integer
     '大图片拍摄，需要小图片辅助
 
     Private Function GetCamPixHeights(ByVal id As Integer, ByVal format As Integer) As Integer()

@@ -1,4 +1,3 @@
-Imports GlobalVar
 Partial Public Class Scan
     Inherits System.Windows.Forms.Form
 
@@ -58,7 +57,7 @@ Partial Public Class Scan
             gr_All.Clear(System.Drawing.Color.FromArgb(250, 250, 250))
             ' jiupian runs on xxptr before any Bitmap wraps it, so everything below reads the
             ' buffer as it is after that call.
-            If (是否纠偏 Or OtherType_AutoCut) Then jiupian(xxptr, 图片宽度, 图片高度)
+            If (Config.是否纠偏 Or OtherType_AutoCut) Then jiupian(xxptr, 图片宽度, 图片高度)
 
             If (RoateCount = 0) Or (RoateCount = 2) Then
                 ' This Bitmap uses the frame memory in place without copying, so it is valid only
@@ -90,7 +89,7 @@ Partial Public Class Scan
             ' isGetBmp is also one-shot and is cleared at the end of this block. While
             ' isJoinTakePhoto is set, the request waits untouched for a later frame.
             If (isGetBmp And (Not isJoinTakePhoto)) Then
-                If 是否纠偏 Then
+                If Config.是否纠偏 Then
 
                     If (ComboBox主头分辨率.SelectedIndex = 0 AndAlso
                         (myMainCam.maxWidth = 3264 Or myMainCam.maxWidth = 1600)) Then
@@ -100,7 +99,7 @@ Partial Public Class Scan
                     ' At colour index 0 without isDelBackCol, GetBmp shares the live frame memory.
                     ' Every other combination copies the pixels into mainBuf instead.
                     If ComboBox颜色格式.SelectedIndex = 0 Then
-                        If isDelBackCol Then
+                        If Config.isDelBackCol Then
                             getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
                         Else
                             If (RoateCount = 0) Or (RoateCount = 2) Then
@@ -115,7 +114,7 @@ Partial Public Class Scan
 
                     ' The barcode is read before 拍照, so BarCodeStr belongs to this frame when 拍照
                     ' runs.
-                    If 命名方式 = 3 Then
+                    If Config.命名方式 = 3 Then
                         BarCodeStr = GetBarCode(xxptr, 图片宽度, 图片高度)
                     End If
                     If isCut = False Then
@@ -143,7 +142,7 @@ Partial Public Class Scan
                             GetBmp = New Bitmap(2856, 3672, 2856 * 3, Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), IntPtr))
                         End If
                     ElseIf ComboBox颜色格式.SelectedIndex = 0 Then
-                        If isDelBackCol Then
+                        If Config.isDelBackCol Then
                             getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
                         Else
                             If (RoateCount = 0) Or (RoateCount = 2) Then
@@ -156,7 +155,7 @@ Partial Public Class Scan
                         getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
                     End If
 
-                    If 命名方式 = 3 Then
+                    If Config.命名方式 = 3 Then
                         BarCodeStr = GetBarCode(xxptr, 图片宽度, 图片高度)
                     End If
                     If isCut = False Then
@@ -182,7 +181,7 @@ Partial Public Class Scan
                             GetBmp = New Bitmap(1600, 2000, 1600 * 3, Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), IntPtr))
                         End If
                     ElseIf ComboBox颜色格式.SelectedIndex = 0 Then
-                        If isDelBackCol Then
+                        If Config.isDelBackCol Then
                             getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
                         Else
                             If (RoateCount = 0) Or (RoateCount = 2) Then
@@ -195,7 +194,7 @@ Partial Public Class Scan
                         getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
                     End If
 
-                    If 命名方式 = 3 Then
+                    If Config.命名方式 = 3 Then
                         BarCodeStr = GetBarCode(xxptr, 图片宽度, 图片高度)
                     End If
                     If isCut = False Then
@@ -203,7 +202,7 @@ Partial Public Class Scan
                     End If
                 Else
                     If ComboBox颜色格式.SelectedIndex = 0 Then
-                        If isDelBackCol Then
+                        If Config.isDelBackCol Then
                             getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
                         Else
                             If (RoateCount = 0) Or (RoateCount = 2) Then
@@ -216,7 +215,7 @@ Partial Public Class Scan
                         getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
                     End If
 
-                    If 命名方式 = 3 Then
+                    If Config.命名方式 = 3 Then
                         BarCodeStr = GetBarCode(xxptr, 图片宽度, 图片高度)
                     End If
                     If isCut = False Then
@@ -236,10 +235,10 @@ Partial Public Class Scan
                     If ComboBox颜色格式.SelectedIndex <> 0 Then
                         getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
                     End If
-                    If (ComboBox颜色格式.SelectedIndex = 0) And isDelBackCol = True Then
+                    If (ComboBox颜色格式.SelectedIndex = 0) And Config.isDelBackCol = True Then
                         getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
                     End If
-                    If 命名方式 = 3 Then
+                    If Config.命名方式 = 3 Then
                         BarCodeStr = GetBarCode(xxptr, 图片宽度, 图片高度)
                     End If
                     AreaTakePhoto()
@@ -256,7 +255,7 @@ Partial Public Class Scan
             If Not (bm Is Nothing) Then
                 gr_All.DrawImage(bm, New Rectangle(newx1, newy1, neww, newh), New Rectangle(newx2, newy2, 图片宽度, 图片高度), GraphicsUnit.Pixel)
             End If
-            If isCut = False AndAlso (是否纠偏) Then
+            If isCut = False AndAlso (Config.是否纠偏) Then
 
                 ' return_val holds 40 values: 5 boxes of 4 corner points each, stored as x,y
                 ' pairs. Box kk uses indices (kk - 1) * 8 through (kk - 1) * 8 + 7, and the four
@@ -273,7 +272,7 @@ Partial Public Class Scan
 
                     Dim kk As Int32
                     Dim times As Int32
-                    If 是否多图裁剪 = False Then
+                    If Config.是否多图裁剪 = False Then
                         times = 1
                     Else
                         times = 5

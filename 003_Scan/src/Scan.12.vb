@@ -133,7 +133,7 @@ Partial Public Class Scan
         isWiseShoot = True
         ' ReDim takes an upper bound, so this holds ImgWidth*ImgHeight*3+1 bytes. For example,
         ' 1920×1080 gives 6220801.
-        ReDim transBuf(ImgWidth * ImgHeight * 3)
+        ReDim vsBuf(ImgWidth * ImgHeight * 3)
         ' Settings are locked while shooting continuously. Nothing in this method enables them
         ' again.
         control_disaenable()
@@ -559,4 +559,15 @@ Module FilePropertie
         Dim hProcess As IntPtr
     End Structure
     Public isOpen As Boolean = False
+
+    Public Sub ShowPropertie(ByVal hwnd As IntPtr, ByVal file As String)
+        Dim info As New SHELLEXECUTEINFO
+        info.cbSize = Marshal.SizeOf(info)
+        info.fMask = SEE_MASK_NOCLOSEPROCESS Or SEE_MASK_INVOKEIDLIST Or SEE_MASK_FLAG_NO_UI
+        info.hwnd = hwnd
+        info.lpVerb = "properties"
+        info.lpFile = file
+        info.nShow = SW_HIDE
+        ShellExecuteEx(info)
+    End Sub
 End Module

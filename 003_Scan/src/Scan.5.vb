@@ -9,7 +9,7 @@ Partial Public Class Scan
     ''' <summary>
     ''' Cleared to zero after each scan, 40 entries long.
     ''' </summary>
-    Private pVal() As Integer
+    Private pVal(39) As Integer
     Private x_min, x_max, y_min, y_max As Integer
     ''' <summary>
     ''' Rotation in degrees as used by RotateTransform. Positive turns clockwise on screen.

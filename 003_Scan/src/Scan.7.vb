@@ -122,7 +122,7 @@ Partial Public Class Scan
             ' example 2592x1944 gives 648x486.
             backGroupBmp = New Bitmap(bm.Width \ 4, bm.Height \ 4)
             Dim g_bg As Graphics = Graphics.FromImage(backGroupBmp)
-            g_bg.DrawImage(oneBmp, 0, 0, bm.Width / 4, bm.Height / 4)
+            g_bg.DrawImage(oneBmp, 0, 0, bm.Width \ 4, bm.Height \ 4)
             g_bg.Dispose()
             IdCardDlg.PictureBox1.BackgroundImage = backGroupBmp
 
@@ -149,7 +149,7 @@ Partial Public Class Scan
             End If
             backGroupBmp = New Bitmap(bm.Width \ 4, bm.Height \ 4)
             Dim g_bg As Graphics = Graphics.FromImage(backGroupBmp)
-            g_bg.DrawImage(twoBmp, 0, 0, bm.Width / 4, bm.Height / 4)
+            g_bg.DrawImage(twoBmp, 0, 0, bm.Width \ 4, bm.Height \ 4)
             g_bg.Dispose()
             IdCardDlg.PictureBox2.BackgroundImage = backGroupBmp
 
@@ -212,7 +212,7 @@ Partial Public Class Scan
             End If
             backGroupBmp = New Bitmap(bm.Width \ 4, bm.Height \ 4)
             Dim g_bg As Graphics = Graphics.FromImage(backGroupBmp)
-            g_bg.DrawImage(oneBmp, 0, 0, bm.Width / 4, bm.Height / 4)
+            g_bg.DrawImage(oneBmp, 0, 0, bm.Width \ 4, bm.Height \ 4)
             g_bg.Dispose()
 
             ImagesJoin.PictureBox1.BackgroundImage = backGroupBmp
@@ -232,7 +232,7 @@ Partial Public Class Scan
             End If
             backGroupBmp = New Bitmap(bm.Width \ 4, bm.Height \ 4)
             Dim g_bg As Graphics = Graphics.FromImage(backGroupBmp)
-            g_bg.DrawImage(twoBmp, 0, 0, bm.Width / 4, bm.Height / 4)
+            g_bg.DrawImage(twoBmp, 0, 0, bm.Width \ 4, bm.Height \ 4)
             g_bg.Dispose()
             ImagesJoin.PictureBox1.BackgroundImage = backGroupBmp
             ImagesJoin.Label1.Text = "2"
@@ -259,7 +259,7 @@ Partial Public Class Scan
             End If
             backGroupBmp = New Bitmap(bm.Width \ 4, bm.Height \ 4)
             Dim g_bg As Graphics = Graphics.FromImage(backGroupBmp)
-            g_bg.DrawImage(threeBmp, 0, 0, bm.Width / 4, bm.Height / 4)
+            g_bg.DrawImage(threeBmp, 0, 0, bm.Width \ 4, bm.Height \ 4)
             g_bg.Dispose()
 
             ImagesJoin.PictureBox1.BackgroundImage = backGroupBmp
@@ -280,7 +280,7 @@ Partial Public Class Scan
             End If
             backGroupBmp = New Bitmap(bm.Width \ 4, bm.Height \ 4)
             Dim g_bg As Graphics = Graphics.FromImage(backGroupBmp)
-            g_bg.DrawImage(fourBmp, 0, 0, bm.Width / 4, bm.Height / 4)
+            g_bg.DrawImage(fourBmp, 0, 0, bm.Width \ 4, bm.Height \ 4)
             g_bg.Dispose()
 
             ImagesJoin.PictureBox1.BackgroundImage = backGroupBmp
@@ -314,8 +314,8 @@ Partial Public Class Scan
         Dim g As Graphics = Graphics.FromImage(myBmp)
 
         g.Clear(Color.White)
-        g.DrawImage(oneBmp, (maxWidth - oneBmp.Width) / 2, 0)
-        g.DrawImage(twoBmp, (maxWidth - twoBmp.Width) / 2, oneBmp.Height)
+        g.DrawImage(oneBmp, (maxWidth - oneBmp.Width) \ 2, 0)
+        g.DrawImage(twoBmp, (maxWidth - twoBmp.Width) \ 2, oneBmp.Height)
         g.Dispose()
 
         Dim strSuffix As String = GetSuffix()
@@ -410,8 +410,8 @@ Partial Public Class Scan
                 myBmp = New Bitmap(maxWidth, oneBmp.Height + twoBmp.Height)
                 Dim g As Graphics = Graphics.FromImage(myBmp)
                 g.Clear(Color.White)
-                g.DrawImage(oneBmp, (maxWidth - oneBmp.Width) / 2, 0)
-                g.DrawImage(twoBmp, (maxWidth - twoBmp.Width) / 2, oneBmp.Height)
+                g.DrawImage(oneBmp, (maxWidth - oneBmp.Width) \ 2, 0)
+                g.DrawImage(twoBmp, (maxWidth - twoBmp.Width) \ 2, oneBmp.Height)
                 g.Dispose()
 
             ElseIf mergeCount = 4 Then
@@ -431,10 +431,10 @@ Partial Public Class Scan
                 myBmp = New Bitmap(maxWidth, oneBmp.Height + twoBmp.Height + threeBmp.Height + fourBmp.Height)
                 Dim g As Graphics = Graphics.FromImage(myBmp)
                 g.Clear(Color.White)
-                g.DrawImage(oneBmp, (maxWidth - oneBmp.Width) / 2, 0)
-                g.DrawImage(twoBmp, (maxWidth - twoBmp.Width) / 2, oneBmp.Height)
-                g.DrawImage(threeBmp, (maxWidth - threeBmp.Width) / 2, oneBmp.Height + twoBmp.Height)
-                g.DrawImage(fourBmp, (maxWidth - fourBmp.Width) / 2, oneBmp.Height + twoBmp.Height + threeBmp.Height)
+                g.DrawImage(oneBmp, (maxWidth - oneBmp.Width) \ 2, 0)
+                g.DrawImage(twoBmp, (maxWidth - twoBmp.Width) \ 2, oneBmp.Height)
+                g.DrawImage(threeBmp, (maxWidth - threeBmp.Width) \ 2, oneBmp.Height + twoBmp.Height)
+                g.DrawImage(fourBmp, (maxWidth - fourBmp.Width) \ 2, oneBmp.Height + twoBmp.Height + threeBmp.Height)
                 g.Dispose()
 
             End If
@@ -455,8 +455,8 @@ Partial Public Class Scan
                 myBmp = New Bitmap(oneBmp.Width + twoBmp.Width, maxHeight)
                 Dim g As Graphics = Graphics.FromImage(myBmp)
                 g.Clear(Color.White)
-                g.DrawImage(oneBmp, 0, (maxHeight - oneBmp.Height) / 2)
-                g.DrawImage(twoBmp, oneBmp.Width, (maxHeight - twoBmp.Height) / 2)
+                g.DrawImage(oneBmp, 0, (maxHeight - oneBmp.Height) \ 2)
+                g.DrawImage(twoBmp, oneBmp.Width, (maxHeight - twoBmp.Height) \ 2)
                 g.Dispose()
 
             ElseIf mergeCount = 4 Then
@@ -476,10 +476,10 @@ Partial Public Class Scan
                 myBmp = New Bitmap(oneBmp.Width + twoBmp.Width + threeBmp.Width + fourBmp.Width, maxHeight)
                 Dim g As Graphics = Graphics.FromImage(myBmp)
                 g.Clear(Color.White)
-                g.DrawImage(oneBmp, 0, (maxHeight - oneBmp.Height) / 2)
-                g.DrawImage(twoBmp, oneBmp.Width, (maxHeight - twoBmp.Height) / 2)
-                g.DrawImage(threeBmp, oneBmp.Width + twoBmp.Width, (maxHeight - threeBmp.Height) / 2)
-                g.DrawImage(fourBmp, oneBmp.Width + twoBmp.Width + threeBmp.Width, (maxHeight - fourBmp.Height) / 2)
+                g.DrawImage(oneBmp, 0, (maxHeight - oneBmp.Height) \ 2)
+                g.DrawImage(twoBmp, oneBmp.Width, (maxHeight - twoBmp.Height) \ 2)
+                g.DrawImage(threeBmp, oneBmp.Width + twoBmp.Width, (maxHeight - threeBmp.Height) \ 2)
+                g.DrawImage(fourBmp, oneBmp.Width + twoBmp.Width + threeBmp.Width, (maxHeight - fourBmp.Height) \ 2)
                 g.Dispose()
 
             End If

@@ -24,7 +24,23 @@ Public Class PublicBoardTests
                 p.WaitForExit()
             Next
         Next
+        For Each p In ScanProcesses()
+            p.Kill()
+            p.WaitForExit()
+        Next
     End Sub
+
+    ' Scan runs as mono-sgen under Mono, so it is found by its command line.
+    Private Shared Function ScanProcesses() As List(Of Process)
+        Dim found As New List(Of Process)
+        For Each p In Process.GetProcesses()
+            Try
+                If File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains("Scan.exe") Then found.Add(p)
+            Catch ex As IOException
+            End Try
+        Next
+        Return found
+    End Function
 
     Private Shared Function Running(ByVal name As String, Optional ByVal count As Integer = 1) As Boolean
         For i = 1 To 50
@@ -77,15 +93,17 @@ Public Class PublicBoardTests
         Assert.True(Running("Board"))
     End Sub
 
-    ' F4: the scan button ends ShowPiece and Browser.
+    ' F4: the scan button ends ShowPiece and Browser and starts Scan.
     <Fact>
     Public Sub ScanButtonEndsTheOtherPrograms()
+        board.Show()
+        EndStandIns()
         StartStandIn("ShowPiece")
         StartStandIn("Browser")
-        board.Show()
         board.Button3.PerformClick()
         Assert.True(Running("ShowPiece", 0))
         Assert.True(Running("Browser", 0))
+        Assert.NotEmpty(ScanProcesses())
     End Sub
 
     ' F5: the ShowPiece button ends Browser and starts ShowPiece once.

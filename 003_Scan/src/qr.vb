@@ -1,0 +1,2 @@
+Public Class qr
+End Class
