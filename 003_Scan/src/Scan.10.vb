@@ -572,12 +572,12 @@ Partial Public Class Scan
     ''' Invoke, which waits until the work finishes.
     ''' </summary>
     Public Sub TakePhoto()
-        BeginInvoke(New EventHandler(AddressOf TakePhoto1))
+        BeginInvoke(New EventHandler(AddressOf TakePhoto1), Me, EventArgs.Empty)
     End Sub
     Public Sub SecCamTakePhoto()
-        Invoke(New EventHandler(AddressOf TakePhoto2))
+        Invoke(New EventHandler(AddressOf TakePhoto2), Me, EventArgs.Empty)
     End Sub
     Public Sub CutBitmap()
-        BeginInvoke(New EventHandler(AddressOf CutBMP))
+        BeginInvoke(New EventHandler(AddressOf CutBMP), Me, EventArgs.Empty)
     End Sub
 End Class

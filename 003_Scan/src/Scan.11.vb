@@ -65,9 +65,9 @@ Partial Public Class Scan
                 ' must be tightly packed. GDI+ needs the stride to be a multiple of 4. At
                 ' rotations 1 and 3 the buffer is read as ImgHeight wide, so the frame arrives
                 ' with its axes swapped.
-                bm = New Bitmap(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                bm = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
             ElseIf (RoateCount = 1) Or (RoateCount = 3) Then
-                bm = New Bitmap(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                bm = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
             End If
 
             ' This is a one-shot request. mainBuf is filled before any capture handler runs, and
@@ -103,9 +103,9 @@ Partial Public Class Scan
                             getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
                         Else
                             If (RoateCount = 0) Or (RoateCount = 2) Then
-                                GetBmp = New Bitmap(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
                             ElseIf (RoateCount = 1) Or (RoateCount = 3) Then
-                                GetBmp = New Bitmap(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
                             End If
                         End If
                     Else
@@ -136,19 +136,19 @@ Partial Public Class Scan
                             ImageInsert(xxptr, mainBuf, 图片宽度, 图片高度, 2856, 3672)
                         End If
                         If (RoateCount = 0) Or (RoateCount = 2) Then
-                            GetBmp = New Bitmap(3672, 2856, 3672 * 3, Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), IntPtr))
+                            GetBmp = CopyBitmap24(3672, 2856, 3672 * 3, Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), IntPtr))
                         End If
                         If (RoateCount = 1) Or (RoateCount = 3) Then
-                            GetBmp = New Bitmap(2856, 3672, 2856 * 3, Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), IntPtr))
+                            GetBmp = CopyBitmap24(2856, 3672, 2856 * 3, Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), IntPtr))
                         End If
                     ElseIf ComboBox颜色格式.SelectedIndex = 0 Then
                         If Config.isDelBackCol Then
                             getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
                         Else
                             If (RoateCount = 0) Or (RoateCount = 2) Then
-                                GetBmp = New Bitmap(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
                             ElseIf (RoateCount = 1) Or (RoateCount = 3) Then
-                                GetBmp = New Bitmap(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
                             End If
                         End If
                     Else
@@ -175,19 +175,19 @@ Partial Public Class Scan
                             ImageInsert(xxptr, mainBuf, 图片宽度, 图片高度, 1600, 2000)
                         End If
                         If (RoateCount = 0) Or (RoateCount = 2) Then
-                            GetBmp = New Bitmap(2000, 1600, 2000 * 3, Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), IntPtr))
+                            GetBmp = CopyBitmap24(2000, 1600, 2000 * 3, Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), IntPtr))
                         End If
                         If (RoateCount = 1) Or (RoateCount = 3) Then
-                            GetBmp = New Bitmap(1600, 2000, 1600 * 3, Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), IntPtr))
+                            GetBmp = CopyBitmap24(1600, 2000, 1600 * 3, Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), IntPtr))
                         End If
                     ElseIf ComboBox颜色格式.SelectedIndex = 0 Then
                         If Config.isDelBackCol Then
                             getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
                         Else
                             If (RoateCount = 0) Or (RoateCount = 2) Then
-                                GetBmp = New Bitmap(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
                             ElseIf (RoateCount = 1) Or (RoateCount = 3) Then
-                                GetBmp = New Bitmap(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
                             End If
                         End If
                     Else
@@ -206,9 +206,9 @@ Partial Public Class Scan
                             getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
                         Else
                             If (RoateCount = 0) Or (RoateCount = 2) Then
-                                GetBmp = New Bitmap(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
                             ElseIf (RoateCount = 1) Or (RoateCount = 3) Then
-                                GetBmp = New Bitmap(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
                             End If
                         End If
                     Else
@@ -228,9 +228,9 @@ Partial Public Class Scan
                 ' assignment made above, and AreaTakePhoto takes the place of 拍照.
                 If isCut = True Then
                     If (RoateCount = 0) Or (RoateCount = 2) Then
-                        GetBmp = New Bitmap(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                        GetBmp = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
                     ElseIf (RoateCount = 1) Or (RoateCount = 3) Then
-                        GetBmp = New Bitmap(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                        GetBmp = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
                     End If
                     If ComboBox颜色格式.SelectedIndex <> 0 Then
                         getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
@@ -424,16 +424,16 @@ Partial Public Class Scan
                 ' Opposite handles share one cursor file. For code 9 or 0 the cursor is left as it
                 ' was. Each New Cursor reads the file from disk, and a missing file throws.
                 If dragResize = 1 Or dragResize = 5 Then
-                    myCursor = New Cursor(My.Application.Info.DirectoryPath & "\Cursors\size4_il.cur")
+                    myCursor = New Cursor(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "Cursors" & IO.Path.DirectorySeparatorChar & "size4_il.cur")
                     Me.Cursor = myCursor
                 ElseIf dragResize = 2 Or dragResize = 6 Then
-                    myCursor = New Cursor(My.Application.Info.DirectoryPath & "\Cursors\size1_il.cur")
+                    myCursor = New Cursor(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "Cursors" & IO.Path.DirectorySeparatorChar & "size1_il.cur")
                     Me.Cursor = myCursor
                 ElseIf dragResize = 3 Or dragResize = 7 Then
-                    myCursor = New Cursor(My.Application.Info.DirectoryPath & "\Cursors\size3_il.cur")
+                    myCursor = New Cursor(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "Cursors" & IO.Path.DirectorySeparatorChar & "size3_il.cur")
                     Me.Cursor = myCursor
                 ElseIf dragResize = 4 Or dragResize = 8 Then
-                    myCursor = New Cursor(My.Application.Info.DirectoryPath & "\Cursors\size2_il.cur")
+                    myCursor = New Cursor(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "Cursors" & IO.Path.DirectorySeparatorChar & "size2_il.cur")
                     Me.Cursor = myCursor
                 End If
             End If
@@ -456,34 +456,34 @@ Partial Public Class Scan
                 x = x / 4
                 y = y / 4
                 If (x > top_rec.X And x < top_rec.X + 4 And y > top_rec.Y And y < top_rec.Y + 4) Then
-                    myCursor = New Cursor(My.Application.Info.DirectoryPath & "\Cursors\size4_il.cur")
+                    myCursor = New Cursor(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "Cursors" & IO.Path.DirectorySeparatorChar & "size4_il.cur")
                     Me.Cursor = myCursor
                 ElseIf (x > TopRight_rec.X And x < TopRight_rec.X + 4 And y > TopRight_rec.Y And y < TopRight_rec.Y + 4) Then
-                    myCursor = New Cursor(My.Application.Info.DirectoryPath & "\Cursors\size1_il.cur")
+                    myCursor = New Cursor(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "Cursors" & IO.Path.DirectorySeparatorChar & "size1_il.cur")
                     Me.Cursor = myCursor
                 ElseIf (x > Right_rec.X And x < Right_rec.X + 4 And y > Right_rec.Y And y < Right_rec.Y + 4) Then
-                    myCursor = New Cursor(My.Application.Info.DirectoryPath & "\Cursors\size3_il.cur")
+                    myCursor = New Cursor(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "Cursors" & IO.Path.DirectorySeparatorChar & "size3_il.cur")
                     Me.Cursor = myCursor
                 ElseIf (x > BottomRight_rec.X And x < BottomRight_rec.X + 4 And y > BottomRight_rec.Y And y < BottomRight_rec.Y + 4) Then
-                    myCursor = New Cursor(My.Application.Info.DirectoryPath & "\Cursors\size2_il.cur")
+                    myCursor = New Cursor(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "Cursors" & IO.Path.DirectorySeparatorChar & "size2_il.cur")
                     Me.Cursor = myCursor
                 ElseIf (x > Bottom_rec.X And x < Bottom_rec.X + 4 And y > Bottom_rec.Y And y < Bottom_rec.Y + 4) Then
-                    myCursor = New Cursor(My.Application.Info.DirectoryPath & "\Cursors\size4_il.cur")
+                    myCursor = New Cursor(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "Cursors" & IO.Path.DirectorySeparatorChar & "size4_il.cur")
                     Me.Cursor = myCursor
                 ElseIf (x > BottomLeft_rec.X And x < BottomLeft_rec.X + 4 And y > BottomLeft_rec.Y And y < BottomLeft_rec.Y + 4) Then
-                    myCursor = New Cursor(My.Application.Info.DirectoryPath & "\Cursors\size1_il.cur")
+                    myCursor = New Cursor(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "Cursors" & IO.Path.DirectorySeparatorChar & "size1_il.cur")
                     Me.Cursor = myCursor
                 ElseIf (x > Left_rec.X And x < Left_rec.X + 4 And y > Left_rec.Y And y < Left_rec.Y + 4) Then
-                    myCursor = New Cursor(My.Application.Info.DirectoryPath & "\Cursors\size3_il.cur")
+                    myCursor = New Cursor(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "Cursors" & IO.Path.DirectorySeparatorChar & "size3_il.cur")
                     Me.Cursor = myCursor
                 ElseIf (x > TopLeft_rec.X And x < TopLeft_rec.X + 4 And y > TopLeft_rec.Y And y < TopLeft_rec.Y + 4) Then
-                    myCursor = New Cursor(My.Application.Info.DirectoryPath & "\Cursors\size2_il.cur")
+                    myCursor = New Cursor(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "Cursors" & IO.Path.DirectorySeparatorChar & "size2_il.cur")
                     Me.Cursor = myCursor
                 ElseIf (x > RcDraw.X And x < RcDraw.X + RcDraw.Width And y > RcDraw.Y And y < RcDraw.Y + RcDraw.Height) Then
                     myCursor = Cursors.SizeAll
                     Me.Cursor = myCursor
                 Else
-                    myCursor = New Cursor(My.Application.Info.DirectoryPath & "\Cursors\cross_il.cur")
+                    myCursor = New Cursor(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "Cursors" & IO.Path.DirectorySeparatorChar & "cross_il.cur")
                     Me.Cursor = myCursor
                 End If
             End If
@@ -494,7 +494,7 @@ Partial Public Class Scan
         If e.Button = MouseButtons.Left Then 左键按下 = False
         ' Only a freshly drawn box is normalised here. Dragging an existing box skips this block.
         If isCut = True And isDragRcDraw = False Then
-            myCursor = New Cursor(My.Application.Info.DirectoryPath & "\Cursors\cross_il.cur")
+            myCursor = New Cursor(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "Cursors" & IO.Path.DirectorySeparatorChar & "cross_il.cur")
             Me.Cursor = myCursor
             ' This normalises a box drawn leftward or upward so that RcDraw.X and Y are its
             ' top-left corner. If point1 is left of and above point2, no branch applies. If the

@@ -65,7 +65,7 @@ Partial Public Class Scan
             If imgptrrr <> Nothing Then
                 ' This bitmap wraps the camera memory rather than owning pixels. The stride
                 ' assumes rows of width*3 bytes with no padding.
-                S_bm = New Bitmap(mySecCam.width, mySecCam.height, mySecCam.width * 3, Imaging.PixelFormat.Format24bppRgb, imgptrrr)
+                S_bm = CopyBitmap24(mySecCam.width, mySecCam.height, mySecCam.width * 3, Imaging.PixelFormat.Format24bppRgb, imgptrrr)
                 If isJoinTakePhoto Then
                     getbuf(secBuf, imgptrrr, mySecCam.width, mySecCam.height)
                     If ComboBox颜色格式.SelectedIndex = 1 Then

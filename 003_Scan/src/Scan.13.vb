@@ -127,6 +127,22 @@ Partial Public Class Scan
     Dim Lx, Ly As Integer
 #End Region
 
+    ''' <summary>
+    ''' A new 24-bit bitmap holding a copy of the w x h frame at ptr (rows stride bytes apart).
+    ''' libgdiplus cannot use a 24-bit buffer in place, so the rows are copied in.
+    ''' </summary>
+    Private Function CopyBitmap24(ByVal w As Integer, ByVal h As Integer, ByVal stride As Integer, ByVal format As Imaging.PixelFormat, ByVal ptr As IntPtr) As Bitmap
+        Dim bmp As New Bitmap(w, h, format)
+        Dim data As Imaging.BitmapData = bmp.LockBits(New Rectangle(0, 0, w, h), Imaging.ImageLockMode.WriteOnly, format)
+        Dim row(w * 3 - 1) As Byte
+        For y As Integer = 0 To h - 1
+            Marshal.Copy(ptr + y * stride, row, 0, row.Length)
+            Marshal.Copy(row, 0, data.Scan0 + y * data.Stride, row.Length)
+        Next
+        bmp.UnlockBits(data)
+        Return bmp
+    End Function
+
     Private Sub TakePhoto1(ByVal sender As System.Object, ByVal e As System.EventArgs)
         拍照()
     End Sub

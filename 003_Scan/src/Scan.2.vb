@@ -37,7 +37,7 @@ Partial Public Class Scan
     Private Sub ButtonTIF_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonTIF.Click
 
         Dim Myitem As ListViewItem
-        Dim path As String = TextBox文件目录.Text & "\"
+        Dim path As String = TextBox文件目录.Text & IO.Path.DirectorySeparatorChar
         tifPathList.Clear()
 
         Dim ext As String = ""
@@ -162,8 +162,8 @@ Partial Public Class Scan
     Private Sub Scan_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
 
         '关闭时，判断是否存在身份证识别，有生成文件则先删除，否则识别工具出问题
-        If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\SFZ_out.jpg") Then
-            System.IO.File.Delete(My.Application.Info.DirectoryPath & "\SFZ_out.jpg")
+        If System.IO.File.Exists(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "SFZ_out.jpg") Then
+            System.IO.File.Delete(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "SFZ_out.jpg")
         End If
 
         '关闭一键自动拍摄
@@ -423,7 +423,7 @@ Partial Public Class Scan
             '识别身份证时拍摄，变成纠偏按钮
             If isSFZshoot = True Then
                 '识别信息还没返回时，直接照相
-                If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\SFZ_out.jpg") Then
+                If System.IO.File.Exists(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "SFZ_out.jpg") Then
 
 
                     Exit Sub
@@ -860,7 +860,7 @@ Partial Public Class Scan
     '初始化各种配置
     Public Sub ConfigInit()
         Dim tmpSavepath As String
-        tmpSavepath = System.Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + "\MyIMG"
+        tmpSavepath = System.Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + IO.Path.DirectorySeparatorChar + "MyIMG"
         TextBox文件目录.Text = tmpSavepath
 
         '读取注册表，返回值是界面控件值，后面界面设置全局配置变量

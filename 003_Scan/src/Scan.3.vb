@@ -15,7 +15,7 @@ Partial Public Class Scan
     ' SpecialFolder.Personal is the user's Documents folder, so each Windows user has a separate
     ' settings file.
     strFilename = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & _
-                                      "\WHOFFICESET.ini"
+                                      IO.Path.DirectorySeparatorChar & "WHOFFICESET.ini"
     '判断配置文件是否存在 
     If System.IO.File.Exists(strFilename) = True Then
         '存在则读取设置信息
@@ -571,7 +571,7 @@ Partial Public Class Scan
       WritePrivateProfileString("SET", "NameSuffix", Config.命名后缀, strFilename)
       WritePrivateProfileString("SET", "iscorrect", Config.是否纠偏, strFilename)
       WritePrivateProfileString("SET", "ismorecut", Config.是否多图裁剪, strFilename)      ' 单图裁剪还是多图裁剪
-      WritePrivateProfileString("SET", "DelBackCol", Config.isDelBackCol, strFilename)
+      WritePrivateProfileString("SET", "isDelBackCol", Config.isDelBackCol, strFilename)
       WritePrivateProfileString("SET", "ImgQuality", Config.图像质量, strFilename)
       WritePrivateProfileString("SET", "A3orA4", Config.A3orA4, strFilename)
     End If

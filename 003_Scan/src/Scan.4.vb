@@ -19,7 +19,7 @@ Partial Public Class Scan
 
         Dim myConfigFile As String
         ' All settings go to MILATECSET.ini in My Documents, under section "SET".
-        myConfigFile = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + "\" + "MILATECSET.ini"
+        myConfigFile = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + IO.Path.DirectorySeparatorChar + "WHOFFICESET.ini"
 
         WritePrivateProfileString("SET", "ImgIndex", CStr(Config.图像序号), myConfigFile)
         WritePrivateProfileString("SET", "FileIndex", CStr(Config.文件格式Index), myConfigFile)
@@ -65,7 +65,7 @@ Partial Public Class Scan
 
         WritePrivateProfileString("SET", "iscorrect", CStr(Config.是否纠偏), myConfigFile)
         WritePrivateProfileString("SET", "ismorecut", CStr(Config.是否多图裁剪), myConfigFile)
-        WritePrivateProfileString("SET", "DelBackCol", CStr(Config.isDelBackCol), myConfigFile)
+        WritePrivateProfileString("SET", "isDelBackCol", CStr(Config.isDelBackCol), myConfigFile)
         WritePrivateProfileString("SET", "ImgQuality", CStr(Config.图像质量), myConfigFile)
         WritePrivateProfileString("SET", "A3orA4", CStr(Config.A3orA4), myConfigFile)
 
@@ -90,10 +90,10 @@ Partial Public Class Scan
             If MyReg.ValueCount > 0 Then
 
                 Dim obj As Object = MyReg.GetValue("savepath")
-                ' The drive prefix runs up to and including the first backslash, e.g. "D:\data"
+                ' The drive prefix runs up to and including the first path separator, e.g. "D:\data"
                 ' gives "D:\", matching the form GetLogicalDrives returns. A path with no
                 ' backslash gives "", which matches no drive and so falls back to savefolder.
-                Dim littlepath As Integer = obj.ToString().IndexOf("\")
+                Dim littlepath As Integer = obj.ToString().IndexOf(IO.Path.DirectorySeparatorChar)
                 Dim diskstr As String = obj.ToString().Substring(0, littlepath + 1)
                 Dim diskexit As Boolean = False
                 Dim drives As String() = System.IO.Directory.GetLogicalDrives()
@@ -154,7 +154,7 @@ Partial Public Class Scan
             point2_rec.Y = 1
             RcDraw.Width = 1
             RcDraw.Height = 1
-            myCursor = New Cursor(My.Application.Info.DirectoryPath & "\Cursors\cross_il.cur")
+            myCursor = New Cursor(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "Cursors" & IO.Path.DirectorySeparatorChar & "cross_il.cur")
             Me.Cursor = myCursor
 
         Else
@@ -224,7 +224,7 @@ Partial Public Class Scan
             DelBackColor2(mainBuf, 图片宽度, 图片高度)
             ' This bitmap wraps mainBuf directly with a stride of 3 bytes per pixel, so mainBuf
             ' must stay alive and unchanged until CAM1_img is disposed.
-            CAM1_img = New System.Drawing.Bitmap(图片宽度, 图片高度, 图片宽度 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), System.IntPtr))
+            CAM1_img = CopyBitmap24(图片宽度, 图片高度, 图片宽度 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), System.IntPtr))
             If GetBmp IsNot Nothing Then
                 GetBmp.Dispose()
             End If
@@ -319,7 +319,7 @@ Partial Public Class Scan
                 nameruler2 = ".jpg"
                 name = name & nameruler2
 
-                snapfilepath = TextBox文件目录.Text & "\" & name
+                snapfilepath = TextBox文件目录.Text & IO.Path.DirectorySeparatorChar & name
                 Dim objEncoderParameters As New System.Drawing.Imaging.EncoderParameters()
                 ' JPEG quality comes from Config.图像质量, which the encoder reads on a 0 to 100
                 ' scale.
@@ -340,32 +340,32 @@ Partial Public Class Scan
             ElseIf ComboBox文件类型.SelectedIndex = 0 Then
                 nameruler2 = ".bmp"
                 name = name & nameruler2
-                snapfilepath = TextBox文件目录.Text & "\" & name
+                snapfilepath = TextBox文件目录.Text & IO.Path.DirectorySeparatorChar & name
                 docBMP.SetResolution(h_dpi, h_dpi)
 
                 docBMP.Save(snapfilepath, System.Drawing.Imaging.ImageFormat.Bmp)
             ElseIf ComboBox文件类型.SelectedIndex = 2 Then
                 nameruler2 = ".tif"
                 name = name & nameruler2
-                snapfilepath = TextBox文件目录.Text & "\" & name
+                snapfilepath = TextBox文件目录.Text & IO.Path.DirectorySeparatorChar & name
                 docBMP.SetResolution(h_dpi, h_dpi)
                 docBMP.Save(snapfilepath, System.Drawing.Imaging.ImageFormat.Tiff)
             ElseIf ComboBox文件类型.SelectedIndex = 3 Then
                 nameruler2 = ".pdf"
                 name = name & nameruler2
-                snapfilepath = TextBox文件目录.Text & "\" & name
+                snapfilepath = TextBox文件目录.Text & IO.Path.DirectorySeparatorChar & name
                 导出PDF函数(snapfilepath, docBMP)
                 PdfEncrypt(snapfilepath)
             ElseIf ComboBox文件类型.SelectedIndex = 4 Then
                 nameruler2 = ".png"
                 name = name & nameruler2
-                snapfilepath = TextBox文件目录.Text & "\" & name
+                snapfilepath = TextBox文件目录.Text & IO.Path.DirectorySeparatorChar & name
                 docBMP.SetResolution(h_dpi, h_dpi)
                 docBMP.Save(snapfilepath, System.Drawing.Imaging.ImageFormat.Png)
             ElseIf ComboBox文件类型.SelectedIndex = 5 Then
                 nameruler2 = ".gif"
                 name = name & nameruler2
-                snapfilepath = TextBox文件目录.Text & "\" & name
+                snapfilepath = TextBox文件目录.Text & IO.Path.DirectorySeparatorChar & name
                 docBMP.SetResolution(h_dpi, h_dpi)
                 docBMP.Save(snapfilepath, System.Drawing.Imaging.ImageFormat.Gif)
             End If
@@ -405,8 +405,8 @@ Partial Public Class Scan
         CAM1_img.Dispose()
         UpdateSuffix()
         If Config.addSound = 1 Then
-            If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\snap.wav") Then
-                My.Computer.Audio.Play(My.Application.Info.DirectoryPath & "\snap.wav")
+            If System.IO.File.Exists(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "snap.wav") Then
+                My.Computer.Audio.Play(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "snap.wav")
             End If
         End If
     End Sub
@@ -530,12 +530,12 @@ Partial Public Class Scan
         ' Only the first page opens the PDF and names it after namestr. Later calls ignore namestr
         ' until thePdfCount is reset to 0.
         If thePdfCount = 0 Then
-            multiPDFpath = TextBox文件目录.Text & "\" & namestr & ".pdf"
+            multiPDFpath = TextBox文件目录.Text & IO.Path.DirectorySeparatorChar & namestr & ".pdf"
 
             Dim newPtr As Byte()
             ' The path reaches pdf_start as GB2312 bytes, so characters outside that code page
             ' cannot be represented in the file name.
-            newPtr = System.Text.Encoding.GetEncoding("gb2312").GetBytes(TextBox文件目录.Text & "\" & namestr & ".pdf")
+            newPtr = System.Text.Encoding.GetEncoding("gb2312").GetBytes(TextBox文件目录.Text & IO.Path.DirectorySeparatorChar & namestr & ".pdf")
             pdf_start(newPtr)
             Try
                 Dim thumbmp As Bitmap = GenThumbnail(bm)
@@ -551,7 +551,7 @@ Partial Public Class Scan
 
         ' Every page is written to the same pdf.jpg in My Documents, so pdf_addPage must finish
         ' reading it before the next page overwrites it.
-        Dim snapfilepath As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\" & "pdf.jpg"
+        Dim snapfilepath As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & IO.Path.DirectorySeparatorChar & "pdf.jpg"
         Dim objEncoderParameters As New System.Drawing.Imaging.EncoderParameters()
         objEncoderParameters.Param(0) = New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.Quality, CLng(Config.图像质量))
         Dim arrayICI As System.Drawing.Imaging.ImageCodecInfo() = System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders()

@@ -55,7 +55,7 @@ Partial Public Class Scan
             ' The stride 图片宽度 * 3 must be a multiple of 4 for GDI+, and mainBuf must hold 图片宽度 *
             ' 图片高度 * 3 bytes. A Bitmap built on a pointer reads that memory in place, so mainBuf
             ' must stay unchanged until CAM1_img is disposed.
-            CAM1_img = New Bitmap(图片宽度, 图片高度, 图片宽度 * 3, Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
+            CAM1_img = CopyBitmap24(图片宽度, 图片高度, 图片宽度 * 3, Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
             If GetBmp IsNot Nothing Then
                 GetBmp.Dispose()
             End If
@@ -141,7 +141,7 @@ Partial Public Class Scan
                     proc_sub_rect?.SetResolution(h_dpi, h_dpi) '设置图片dpi
                     Dim strs = ".jpg"
                     filename &= strs
-                    strFullPath = TextBox文件目录.Text & "\" & filename
+                    strFullPath = TextBox文件目录.Text & IO.Path.DirectorySeparatorChar & filename
 
 
                     Dim pram As New System.Drawing.Imaging.EncoderParameters()
@@ -213,7 +213,7 @@ Partial Public Class Scan
     Sub BarcodeRecognite_Scan()
         If isOpenMainCam Then
             DelBackColor2(mainBuf, 图片宽度, 图片高度) '去背景，不进行颜色黑白处理
-            CAM1_img = New Bitmap(图片宽度, 图片高度, 图片宽度 * 3, Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
+            CAM1_img = CopyBitmap24(图片宽度, 图片高度, 图片宽度 * 3, Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
             If GetBmp IsNot Nothing Then
                 GetBmp.Dispose()
             End If
@@ -303,7 +303,7 @@ Partial Public Class Scan
                     proc_sub_rect?.SetResolution(h_dpi, h_dpi) '设置图片dpi
                     Dim strs = ".jpg"
                     filename &= strs
-                    strFullPath = TextBox文件目录.Text & "\" & filename
+                    strFullPath = TextBox文件目录.Text & IO.Path.DirectorySeparatorChar & filename
 
                     Dim PARAM As New Imaging.EncoderParameters()  'jpg保存代码
                     PARAM.Param(0) = New Imaging.EncoderParameter(Imaging.Encoder.Quality, Config.图像质量)
@@ -350,7 +350,7 @@ Partial Public Class Scan
     ''' </summary>
     Sub Single_Multi_PDF_Scan()
         If isOpenMainCam Then
-            CAM1_img = New Bitmap(图片宽度, 图片高度, 图片宽度 * 3, Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
+            CAM1_img = CopyBitmap24(图片宽度, 图片高度, 图片宽度 * 3, Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
             If GetBmp IsNot Nothing Then
                 GetBmp.Dispose()
             End If
@@ -422,7 +422,7 @@ Partial Public Class Scan
 
                     Dim strs = ".pdf"
                     filename &= strs
-                    strFullPath = TextBox文件目录.Text & "\" & filename
+                    strFullPath = TextBox文件目录.Text & IO.Path.DirectorySeparatorChar & filename
 
                     导出PDF函数(strFullPath, proc_sub_rect)
 
@@ -462,7 +462,7 @@ Partial Public Class Scan
     ''' </summary>
     Sub IdCard_Scan()
         If isOpenMainCam Then
-            CAM1_img = New Bitmap(图片宽度, 图片高度, 图片宽度 * 3, Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
+            CAM1_img = CopyBitmap24(图片宽度, 图片高度, 图片宽度 * 3, Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
             If GetBmp IsNot Nothing Then
                 GetBmp.Dispose()
             End If
@@ -535,7 +535,7 @@ Partial Public Class Scan
     ''' </summary>
     Sub Wise_Timing_Scan()
         If isOpenMainCam Then
-            CAM1_img = New Bitmap(图片宽度, 图片高度, 图片宽度 * 3, Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
+            CAM1_img = CopyBitmap24(图片宽度, 图片高度, 图片宽度 * 3, Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
             If GetBmp IsNot Nothing Then
                 GetBmp.Dispose()
             End If
@@ -595,7 +595,7 @@ Partial Public Class Scan
                     proc_sub_rect?.SetResolution(h_dpi, h_dpi) '设置图片dpi
                     Dim strs = ".jpg"
                     filename &= strs
-                    strFullPath = TextBox文件目录.Text & "\" & filename
+                    strFullPath = TextBox文件目录.Text & IO.Path.DirectorySeparatorChar & filename
 
 
                     Dim pram As New System.Drawing.Imaging.EncoderParameters()

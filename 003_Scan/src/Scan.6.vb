@@ -125,33 +125,33 @@ Partial Public Class Scan
                                 ' For 24-bit data the stride is the width times 3 and must still
                                 ' be a multiple of 4. 3672 * 3 = 11016 and 2856 * 3 = 8568 both
                                 ' divide by 4.
-                                CAM1_img = New Bitmap(3672, 2856, 3672 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
+                                CAM1_img = CopyBitmap24(3672, 2856, 3672 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
                             End If
                             If (RoateCount = 1) Or (RoateCount = 3) Then
                                 DelBackColor2(mainBuf, 2856, 3672)
-                                CAM1_img = New Bitmap(2856, 3672, 2856 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
+                                CAM1_img = CopyBitmap24(2856, 3672, 2856 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
                             End If
                         Else
                             DelBackColor2(mainBuf, 图片宽度, 图片高度)
-                            CAM1_img = New Bitmap(图片宽度, 图片高度, 图片宽度 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
+                            CAM1_img = CopyBitmap24(图片宽度, 图片高度, 图片宽度 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
                         End If
                     ElseIf ((myMainCam.maxWidth = 1600) And (Config.是否纠偏 = False)) Then
                         If (ComboBox主头分辨率.SelectedIndex = 0) Then
                             If (RoateCount = 0) Or (RoateCount = 2) Then
                                 DelBackColor2(mainBuf, 2000, 1600)
-                                CAM1_img = New Bitmap(2000, 1600, 2000 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
+                                CAM1_img = CopyBitmap24(2000, 1600, 2000 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
                             End If
                             If (RoateCount = 1) Or (RoateCount = 3) Then
                                 DelBackColor2(mainBuf, 1600, 2000)
-                                CAM1_img = New Bitmap(1600, 2000, 1600 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
+                                CAM1_img = CopyBitmap24(1600, 2000, 1600 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
                             End If
                         Else
                             DelBackColor2(mainBuf, 图片宽度, 图片高度)
-                            CAM1_img = New Bitmap(图片宽度, 图片高度, 图片宽度 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
+                            CAM1_img = CopyBitmap24(图片宽度, 图片高度, 图片宽度 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
                         End If
                     Else
                         DelBackColor2(mainBuf, 图片宽度, 图片高度)
-                        CAM1_img = New Bitmap(图片宽度, 图片高度, 图片宽度 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
+                        CAM1_img = CopyBitmap24(图片宽度, 图片高度, 图片宽度 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
                     End If
                     If GetBmp IsNot Nothing Then
                         GetBmp.Dispose()
@@ -216,8 +216,8 @@ Partial Public Class Scan
             ' The shutter sound plays only when addSound is 1 and snap.wav exists in the program
             ' folder.
             If (Config.addSound = 1) Then
-                If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\snap.wav") Then
-                    My.Computer.Audio.Play(My.Application.Info.DirectoryPath & "\snap.wav")
+                If System.IO.File.Exists(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "snap.wav") Then
+                    My.Computer.Audio.Play(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & "snap.wav")
                 End If
             End If
         End If
@@ -327,7 +327,7 @@ Partial Public Class Scan
             If ComboBox文件类型.SelectedIndex = 1 Then
                 fileExtend = ".jpg"
                 strFileName &= fileExtend
-                strFilePath = TextBox文件目录.Text & ("\" & strFileName)
+                strFilePath = TextBox文件目录.Text & (IO.Path.DirectorySeparatorChar & strFileName)
                 Dim myEncoderParameters As New Imaging.EncoderParameters
                 ' The JPEG Quality parameter takes a Long, hence CLng on the configured value.
                 myEncoderParameters.Param(0) = New Imaging.EncoderParameter(Imaging.Encoder.Quality, CLng(Config.图像质量))
@@ -344,7 +344,7 @@ Partial Public Class Scan
             ElseIf ComboBox文件类型.SelectedIndex = 0 Then
                 fileExtend = ".bmp"
                 strFileName &= fileExtend
-                strFilePath = TextBox文件目录.Text & ("\" & strFileName)
+                strFilePath = TextBox文件目录.Text & (IO.Path.DirectorySeparatorChar & strFileName)
                 Try
                     CAM1_img.Save(strFilePath, System.Drawing.Imaging.ImageFormat.Bmp)
                 Catch save_ex As Exception
@@ -352,7 +352,7 @@ Partial Public Class Scan
             ElseIf ComboBox文件类型.SelectedIndex = 2 Then
                 fileExtend = ".tif"
                 strFileName &= fileExtend
-                strFilePath = TextBox文件目录.Text & ("\" & strFileName)
+                strFilePath = TextBox文件目录.Text & (IO.Path.DirectorySeparatorChar & strFileName)
                 Try
                     CAM1_img.Save(strFilePath, System.Drawing.Imaging.ImageFormat.Tiff)
                 Catch save_ex As Exception
@@ -360,13 +360,13 @@ Partial Public Class Scan
             ElseIf ComboBox文件类型.SelectedIndex = 3 Then
                 fileExtend = ".pdf"
                 strFileName &= fileExtend
-                strFilePath = TextBox文件目录.Text & ("\" & strFileName)
+                strFilePath = TextBox文件目录.Text & (IO.Path.DirectorySeparatorChar & strFileName)
                 导出PDF函数(strFilePath, CAM1_img)
                 PdfEncrypt(strFilePath)
             ElseIf ComboBox文件类型.SelectedIndex = 4 Then
                 fileExtend = ".png"
                 strFileName &= fileExtend
-                strFilePath = TextBox文件目录.Text & ("\" & strFileName)
+                strFilePath = TextBox文件目录.Text & (IO.Path.DirectorySeparatorChar & strFileName)
                 Try
                     CAM1_img.Save(strFilePath, System.Drawing.Imaging.ImageFormat.Png)
                 Catch save_ex As Exception
@@ -374,7 +374,7 @@ Partial Public Class Scan
             ElseIf ComboBox文件类型.SelectedIndex = 5 Then
                 fileExtend = ".gif"
                 strFileName &= fileExtend
-                strFilePath = TextBox文件目录.Text & ("\" & strFileName)
+                strFilePath = TextBox文件目录.Text & (IO.Path.DirectorySeparatorChar & strFileName)
                 Try
                     CAM1_img.Save(strFilePath, System.Drawing.Imaging.ImageFormat.Gif)
                 Catch save_ex As Exception
@@ -549,7 +549,7 @@ Partial Public Class Scan
                         If ComboBox文件类型.SelectedIndex = 1 Then
                             fileExtend = ".jpg"
                             strFileName &= fileExtend
-                            strFilePath = TextBox文件目录.Text & ("\" & strFileName)
+                            strFilePath = TextBox文件目录.Text & (IO.Path.DirectorySeparatorChar & strFileName)
                             Dim myEncoderParameters As New Imaging.EncoderParameters
                             myEncoderParameters.Param(0) = New Imaging.EncoderParameter(Imaging.Encoder.Quality, CLng(Config.图像质量))
                             Dim imageCodecs As Imaging.ImageCodecInfo() = Imaging.ImageCodecInfo.GetImageEncoders()
@@ -565,7 +565,7 @@ Partial Public Class Scan
                         ElseIf ComboBox文件类型.SelectedIndex = 0 Then
                             fileExtend = ".bmp"
                             strFileName &= fileExtend
-                            strFilePath = TextBox文件目录.Text & ("\" & strFileName)
+                            strFilePath = TextBox文件目录.Text & (IO.Path.DirectorySeparatorChar & strFileName)
                             Try
                                 bmp.Save(strFilePath, System.Drawing.Imaging.ImageFormat.Bmp)
                             Catch save_ex As Exception
@@ -573,7 +573,7 @@ Partial Public Class Scan
                         ElseIf ComboBox文件类型.SelectedIndex = 2 Then
                             fileExtend = ".tif"
                             strFileName &= fileExtend
-                            strFilePath = TextBox文件目录.Text & ("\" & strFileName)
+                            strFilePath = TextBox文件目录.Text & (IO.Path.DirectorySeparatorChar & strFileName)
                             Try
                                 bmp.Save(strFilePath, System.Drawing.Imaging.ImageFormat.Tiff)
                             Catch save_ex As Exception
@@ -581,13 +581,13 @@ Partial Public Class Scan
                         ElseIf ComboBox文件类型.SelectedIndex = 3 Then
                             fileExtend = ".pdf"
                             strFileName &= fileExtend
-                            strFilePath = TextBox文件目录.Text & ("\" & strFileName)
+                            strFilePath = TextBox文件目录.Text & (IO.Path.DirectorySeparatorChar & strFileName)
                             导出PDF函数(strFilePath, bmp)
                             PdfEncrypt(strFilePath)
                         ElseIf ComboBox文件类型.SelectedIndex = 4 Then
                             fileExtend = ".png"
                             strFileName &= fileExtend
-                            strFilePath = TextBox文件目录.Text & ("\" & strFileName)
+                            strFilePath = TextBox文件目录.Text & (IO.Path.DirectorySeparatorChar & strFileName)
                             Try
                                 bmp.Save(strFilePath, System.Drawing.Imaging.ImageFormat.Png)
                             Catch save_ex As Exception
@@ -595,7 +595,7 @@ Partial Public Class Scan
                         ElseIf ComboBox文件类型.SelectedIndex = 5 Then
                             fileExtend = ".gif"
                             strFileName &= fileExtend
-                            strFilePath = TextBox文件目录.Text & ("\" & strFileName)
+                            strFilePath = TextBox文件目录.Text & (IO.Path.DirectorySeparatorChar & strFileName)
                             Try
                                 bmp.Save(strFilePath, System.Drawing.Imaging.ImageFormat.Gif)
                             Catch save_ex As Exception

@@ -341,7 +341,7 @@ Partial Public Class Scan
         End If
 
         FileName = FileName + ".jpg"
-        strFile = TextBox文件目录.Text + "\" + FileName
+        strFile = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + FileName
         Dim eps As New EncoderParameters
         eps.Param(0) = New EncoderParameter(Encoder.Quality, Config.图像质量)
         Dim arrayICI() As ImageCodecInfo
@@ -581,7 +581,7 @@ Partial Public Class Scan
         If ComboBox文件类型.SelectedIndex = 1 Then
             extSuffix = ".jpg"
             FileName = FileName + extSuffix
-            strFile = TextBox文件目录.Text + "\" + FileName
+            strFile = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + FileName
             Dim eps As New EncoderParameters
             eps.Param(0) = New EncoderParameter(Encoder.Quality, Config.图像质量)
             Dim arrayICI() As ImageCodecInfo
@@ -602,34 +602,34 @@ Partial Public Class Scan
 
             extSuffix = ".bmp"
             FileName = FileName + extSuffix
-            strFile = TextBox文件目录.Text + "\" + FileName
+            strFile = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + FileName
             myBmp.SetResolution(h_dpi, h_dpi)
             myBmp.Save(strFile, System.Drawing.Imaging.ImageFormat.Bmp)
 
         ElseIf ComboBox文件类型.SelectedIndex = 2 Then
             extSuffix = ".tif"
             FileName = FileName + extSuffix
-            strFile = TextBox文件目录.Text + "\" + FileName
+            strFile = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + FileName
             myBmp.SetResolution(h_dpi, h_dpi)
             myBmp.Save(strFile, System.Drawing.Imaging.ImageFormat.Tiff)
         ElseIf ComboBox文件类型.SelectedIndex = 3 Then
             extSuffix = ".pdf"
             FileName = FileName + extSuffix
-            strFile = TextBox文件目录.Text + "\" + FileName
+            strFile = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + FileName
             '保存为PDF
             导出PDF函数(strFile, myBmp)
             PdfEncrypt(strFile)
         ElseIf ComboBox文件类型.SelectedIndex = 4 Then
             extSuffix = ".png"
             FileName = FileName + extSuffix
-            strFile = TextBox文件目录.Text + "\" + FileName
+            strFile = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + FileName
             myBmp.SetResolution(h_dpi, h_dpi)
 
             myBmp.Save(strFile, System.Drawing.Imaging.ImageFormat.Png)
         ElseIf ComboBox文件类型.SelectedIndex = 5 Then
             extSuffix = ".gif"
             FileName = FileName + extSuffix
-            strFile = TextBox文件目录.Text + "\" + FileName
+            strFile = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + FileName
             myBmp.SetResolution(h_dpi, h_dpi)
             myBmp.Save(strFile, System.Drawing.Imaging.ImageFormat.Gif)
         End If

@@ -215,7 +215,7 @@ Partial Public Class Scan
         For Each oItem As ListViewItem In ListView1.SelectedItems
             oldFilenName = oItem.Text
             FileName = oItem.Name
-            nIndex = FileName.LastIndexOf("\")
+            nIndex = FileName.LastIndexOf(IO.Path.DirectorySeparatorChar)
             ' The folder keeps its trailing backslash, so "D:\scan\a.jpg" gives "D:\scan\". With
             ' no backslash, nIndex is -1 and the folder is empty.
             renameFolder = Microsoft.VisualBasic.Left(FileName, nIndex + 1)

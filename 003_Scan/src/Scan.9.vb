@@ -354,37 +354,37 @@ Partial Public Class Scan
             If ComboBox文件类型.SelectedIndex = 1 Then
                 Dim type As String = ".jpg"
                 picstr = picstr + type
-                strdest = TextBox文件目录.Text + "\" + picstr
+                strdest = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + picstr
                 bmp.SetResolution(CType(h_dpi, Single), CType(h_dpi, Single))
                 bmp.Save(strdest, ImageFormat.Jpeg)
             ElseIf ComboBox文件类型.SelectedIndex = 0 Then
                 Dim type As String = ".bmp"
                 picstr = picstr + type
-                strdest = TextBox文件目录.Text + "\" + picstr
+                strdest = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + picstr
                 bmp.SetResolution(CType(h_dpi, Single), CType(h_dpi, Single))
                 bmp.Save(strdest, ImageFormat.Bmp)
             ElseIf ComboBox文件类型.SelectedIndex = 2 Then
                 Dim type As String = ".tif"
                 picstr = picstr + type
-                strdest = TextBox文件目录.Text + "\" + picstr
+                strdest = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + picstr
                 bmp.SetResolution(CType(h_dpi, Single), CType(h_dpi, Single))
                 bmp.Save(strdest, ImageFormat.Tiff)
             ElseIf ComboBox文件类型.SelectedIndex = 3 Then
                 Dim type As String = ".pdf"
                 picstr = picstr + type
-                strdest = TextBox文件目录.Text + "\" + picstr
+                strdest = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + picstr
                 导出PDF函数(strdest, bmp)
                 PdfEncrypt(strdest)
             ElseIf ComboBox文件类型.SelectedIndex = 4 Then
                 Dim type As String = ".png"
                 picstr = picstr + type
-                strdest = TextBox文件目录.Text + "\" + picstr
+                strdest = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + picstr
                 bmp.SetResolution(CType(h_dpi, Single), CType(h_dpi, Single))
                 bmp.Save(strdest, ImageFormat.Png)
             ElseIf ComboBox文件类型.SelectedIndex = 5 Then
                 Dim type As String = ".gif"
                 picstr = picstr + type
-                strdest = TextBox文件目录.Text + "\" + picstr
+                strdest = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + picstr
                 bmp.SetResolution(CType(h_dpi, Single), CType(h_dpi, Single))
                 bmp.Save(strdest, ImageFormat.Gif)
             End If

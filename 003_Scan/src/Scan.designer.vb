@@ -214,8 +214,8 @@ Partial Class Scan
         '
         'TabControl1
         '
-        Me.TabControl1.Controls.Add(Me.TabPage2)
         Me.TabControl1.Controls.Add(Me.TabPage1)
+        Me.TabControl1.Controls.Add(Me.TabPage2)
         Me.TabControl1.Anchor = System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left
         Me.TabControl1.Location = New System.Drawing.Point(2, 2)
         Me.TabControl1.Size = New System.Drawing.Size(170, 716)
@@ -1369,6 +1369,7 @@ Partial Class Scan
         AddHandler Me.KeyDown, AddressOf Me.Scan_KeyDown
 
     End Sub
+
 
     Friend WithEvents Button主图像设置 As System.Windows.Forms.Button
     Friend WithEvents ListView1 As System.Windows.Forms.ListView

@@ -82,7 +82,7 @@ Partial Public Class Scan
             If 翻转角度 = 270 Then rora270(ptr, ww, hh, bufo)
             ' BeginInvoke queues the processing on the UI thread and returns at once, so the
             ' callback does not wait for it.
-            Me.BeginInvoke(New EventHandler(AddressOf 主头数据处理), Nothing)
+            Me.BeginInvoke(New EventHandler(AddressOf 主头数据处理), Me, EventArgs.Empty)
         End If
     End Sub
 
@@ -91,7 +91,7 @@ Partial Public Class Scan
     End Sub
 
     Public Sub 纸张检测()
-        Me.BeginInvoke(New EventHandler(AddressOf 数据复制), Nothing)
+        Me.BeginInvoke(New EventHandler(AddressOf 数据复制), Me, EventArgs.Empty)
     End Sub
     Public Sub 数据复制(ByVal sender As System.Object, ByVal e As System.EventArgs)
         While 1
@@ -142,7 +142,7 @@ Partial Public Class Scan
             If rora = 90 Then rora90(ptr2, ww, hh, bufo2)
             If rora = 180 Then rora180(ptr2, ww, hh, bufo2)
             If rora = 270 Then rora270(ptr2, ww, hh, bufo2)
-            Me.BeginInvoke(New EventHandler(AddressOf 副头数据处理), Nothing)
+            Me.BeginInvoke(New EventHandler(AddressOf 副头数据处理), Me, EventArgs.Empty)
         End If
     End Sub
     ''' <summary>
@@ -179,7 +179,7 @@ Partial Public Class Scan
             result = System.Text.Encoding.GetEncoding("gb2312").GetString(strBytes)
             ' Every non-empty result is also appended, with a timestamp, to a text file on the
             ' desktop.
-            writer = System.IO.File.AppendText(Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & "\\二维码识别结果.txt")
+            writer = System.IO.File.AppendText(Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & IO.Path.DirectorySeparatorChar & "二维码识别结果.txt")
             writer.Write(DateTime.Now.ToString("yyyy-MM-dd hh:mm:ss") & vbCrLf & result & vbCrLf & vbCrLf)
             writer.Close()
         End If
@@ -375,7 +375,7 @@ Partial Public Class Scan
         Dim pathBytes() As Byte, jpgBytes() As Byte
         ' The temp name is fixed, so each export overwrites the same file and deletes it after
         ' pdf_end.
-        Dim tempJpg As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\tempxx.jpg"
+        Dim tempJpg As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & IO.Path.DirectorySeparatorChar & "tempxx.jpg"
         encParams = New EncoderParameters()
         encParams.Param(0) = New EncoderParameter(System.Drawing.Imaging.Encoder.Quality, Config.图像质量)
         codecs = ImageCodecInfo.GetImageEncoders()
@@ -401,7 +401,7 @@ Partial Public Class Scan
     Private Sub 导出多页PDF函数(ByVal listPaths As List(Of String))
         Dim timeStamp As String
         Dim pdfPathBytes() As Byte
-        Dim pdfPath As String = TextBox文件目录.Text & "\"
+        Dim pdfPath As String = TextBox文件目录.Text & IO.Path.DirectorySeparatorChar
         ' The name has one-second resolution, so two merges within the same second target the same
         ' file.
         timeStamp = Format(Now, "yyyyMMddHHmmss")
@@ -427,7 +427,7 @@ Partial Public Class Scan
                     pageBytes = System.Text.Encoding.GetEncoding("gb2312").GetBytes(listPaths(idx))
                     pdf_addPage(pageBytes)
                 Else
-                    tempJpg = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\tempxx.jpg"
+                    tempJpg = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & IO.Path.DirectorySeparatorChar & "tempxx.jpg"
                     fs = New System.IO.FileStream(listPaths(idx), System.IO.FileMode.Open, System.IO.FileAccess.Read)
                     srcImg = CType(Image.FromStream(fs, False), Bitmap)
                     fs.Flush()
