@@ -2,7 +2,9 @@
    camera. CAMAPI_COUNT sets the number of cameras (default 2); CAMAPI_IMAGE / CAMAPI_IMAGE2 name
    a 24-bit BMP that camera 0 / camera 1 sees, scaled to the frame size and read again when the
    file changes. Without one, the camera sees a grey desk with a white page turned a few degrees
-   that carries dark lines. Brightness (property 0) and exposure (control 4) change the frames. */
+   that carries dark lines. Brightness (property 0) and exposure (control 4) change the frames.
+   CAMAPI_PID replaces the product id "0c456366"; the settings dialog and focus requests are
+   printed, and appended to the file CAMAPI_LOG names when that is set. */
 #include <math.h>
 #include <pthread.h>
 #include <stdio.h>
@@ -47,9 +49,22 @@ int CAMAPI_CameraName(int id, char *name, int size)
     return 0;
 }
 
+static void report(const char *format, int a, int b)
+{
+    const char *log = getenv("CAMAPI_LOG");
+    FILE *f;
+    printf(format, a, b);
+    fflush(stdout);
+    if (log && (f = fopen(log, "a")) != NULL) {
+        fprintf(f, format, a, b);
+        fclose(f);
+    }
+}
+
 int CAM_GetDevPID(int id, char *pid)
 {
-    memcpy(pid, "0c456366", 8);
+    const char *product = getenv("CAMAPI_PID");
+    memcpy(pid, product && strlen(product) == 8 ? product : "0c456366", 8);
     return 0;
 }
 
@@ -155,7 +170,7 @@ static int start_preview(int slot, int id, int w, int h, frame_callback callback
     pv->callback = callback;
     pv->running = 1;
     pthread_create(&pv->thread, NULL, run_preview, pv);
-    fprintf(stderr, "CamApi: camera %d opened at %dx%d\n", id, w, h);
+    report("CamApi: camera %d opened at width %d\n", id, w);
     return 0;
 }
 
@@ -166,7 +181,7 @@ static int stop_preview(int slot)
         return -1;
     pv->running = 0;
     pthread_join(pv->thread, NULL);
-    fprintf(stderr, "CamApi: camera %d closed\n", pv->id);
+    report("CamApi: camera %d closed (slot %d)\n", pv->id, slot);
     return 0;
 }
 
@@ -220,10 +235,8 @@ int CAM_CtlSetA(int ctl, int value, int flags)
 
 static int show_dialog(int slot)
 {
-    printf("CamApi: settings of camera %d: brightness %d (%d..%d), exposure %d (%d..%d)%s\n",
-           previews[slot].id, brightness, BRIGHT_MIN, BRIGHT_MAX, exposure, EXPO_MIN, EXPO_MAX,
-           auto_exposure ? ", auto exposure" : "");
-    fflush(stdout);
+    report("CamApi: settings of camera %d: brightness %d", previews[slot].id, brightness);
+    report(", exposure %d, auto %d\n", exposure, auto_exposure);
     return 0;
 }
 
@@ -233,8 +246,7 @@ int CAM_showDLGB(void) { return show_dialog(1); }
 static int focus(int slot)
 {
     focus_requests[slot]++;
-    printf("CamApi: focus request %d for camera %d\n", focus_requests[slot], previews[slot].id);
-    fflush(stdout);
+    report("CamApi: focus request %d for camera %d\n", focus_requests[slot], previews[slot].id);
     return 0;
 }
 

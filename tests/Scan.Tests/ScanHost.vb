@@ -1,0 +1,85 @@
+Imports System.Reflection
+
+''' <summary>
+''' Runs the program's main form (the default instance its other windows use) on the virtual
+''' camera, and reaches its private state.
+''' </summary>
+Public MustInherit Class ScanHost
+    Implements IDisposable
+
+    Protected Shared ReadOnly Home As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
+    Protected Shared ReadOnly IniFile As String = Path.Combine(Home, "WHOFFICESET.ini")
+    Protected scan As Global.Scan.Scan
+
+    Protected Sub New()
+        Environment.SetEnvironmentVariable("CAMAPI_COUNT", Nothing)
+        Environment.SetEnvironmentVariable("CAMAPI_PID", Nothing)
+    End Sub
+
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        If scan IsNot Nothing AndAlso Not scan.IsDisposed Then CloseScan()
+    End Sub
+
+    ''' <summary>
+    ''' Pumps the message loop until the condition holds or the time runs out.
+    ''' </summary>
+    Protected Shared Function WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal ms As Integer = 10000) As Boolean
+        Dim watch = Stopwatch.StartNew()
+        While watch.ElapsedMilliseconds < ms
+            Application.DoEvents()
+            If condition() Then Return True
+            Threading.Thread.Sleep(10)
+        End While
+        Return condition()
+    End Function
+
+    ''' <summary>
+    ''' Shows Scan and waits until the main camera's frames are drawn.
+    ''' </summary>
+    Protected Sub StartScan()
+        scan = Global.Scan.My.MyProject.Forms.Scan
+        scan.Show()
+        Assert.True(WaitFor(Function() scan.isOpenMainCam AndAlso Field("bm") IsNot Nothing), "no frame")
+    End Sub
+
+    ''' <summary>
+    ''' Closes Scan as the user does; TimerClose releases the cameras step by step. Its last
+    ''' step calls Application.Exit, whose quit message is drained before the next test.
+    ''' </summary>
+    Protected Sub CloseScan()
+        scan.Close()
+        Assert.True(WaitFor(Function() scan.IsDisposed))
+        WaitFor(Function() False, 500)
+    End Sub
+
+    Protected Function Field(ByVal name As String) As Object
+        Return GetType(Global.Scan.Scan).GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(scan)
+    End Function
+
+    Protected Sub SetField(ByVal name As String, ByVal value As Object)
+        GetType(Global.Scan.Scan).GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(scan, value)
+    End Sub
+
+    Protected Function Run(ByVal name As String, ParamArray ByVal args() As Object) As Object
+        Return GetType(Global.Scan.Scan).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(scan, args)
+    End Function
+
+    ''' <summary>
+    ''' The colour the screen shows at a point of the preview panel.
+    ''' </summary>
+    Protected Function PanelPixel(ByVal x As Integer, ByVal y As Integer) As Color
+        Using shot As New Bitmap(1, 1)
+            Using g = Graphics.FromImage(shot)
+                g.CopyFromScreen(scan.Panel11.PointToScreen(New Point(x, y)), Point.Empty, New Size(1, 1))
+            End Using
+            Return shot.GetPixel(0, 0)
+        End Using
+    End Function
+
+    Protected Shared Function IniValue(ByVal key As String) As String
+        For Each line In File.ReadAllLines(IniFile)
+            If line.StartsWith(key & "=") Then Return line.Substring(key.Length + 1)
+        Next
+        Return Nothing
+    End Function
+End Class
