@@ -18,15 +18,20 @@ Public Class PublicBoardTests
     End Sub
 
     Private Shared Sub EndStandIns()
+        Dim ended As New List(Of Process)
         For Each name In StandIns
-            For Each p In Process.GetProcessesByName(name)
-                p.Kill()
-                p.WaitForExit()
-            Next
+            ended.AddRange(Process.GetProcessesByName(name))
         Next
-        For Each p In ScanProcesses()
+        ended.AddRange(ScanProcesses())
+        For Each p In ended
             p.Kill()
             p.WaitForExit()
+            ' Mono reaps its children a moment later; until then the program's own process
+            ' loops would meet an exited process.
+            For i = 1 To 100
+                If Not Directory.Exists("/proc/" & p.Id) Then Exit For
+                Threading.Thread.Sleep(20)
+            Next
         Next
     End Sub
 

@@ -76,6 +76,47 @@ Public MustInherit Class ScanHost
         End Using
     End Function
 
+    ''' <summary>
+    ''' A fresh folder that becomes the save folder.
+    ''' </summary>
+    Protected Function NewSaveFolder() As String
+        Dim folder = Path.Combine(Path.GetTempPath(), "scan-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        scan.TextBox文件目录.Text = folder
+        Return folder
+    End Function
+
+    ''' <summary>
+    ''' Presses the photo button and returns the path of the file the list gains.
+    ''' </summary>
+    Protected Function TakePhoto(Optional ByVal button As Button = Nothing) As String
+        Dim count = scan.ListView1.Items.Count
+        If button Is Nothing Then button = scan.Button主头拍照
+        button.PerformClick()
+        Assert.True(WaitFor(Function() scan.ListView1.Items.Count > count), "no photo listed")
+        Return scan.ListView1.Items(scan.ListView1.Items.Count - 1).Name
+    End Function
+
+    ''' <summary>
+    ''' Answers the next dialog of the given type with the given text in its first text box
+    ''' (Nothing: cancel).
+    ''' </summary>
+    Protected Shared Sub AnswerDialog(Of T As Form)(ByVal text As String)
+        Dim answer As New Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    Dim dialog = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                    If dialog Is Nothing OrElse Not dialog.Visible Then Exit Sub
+                                    answer.Stop()
+                                    If text Is Nothing Then
+                                        dialog.DialogResult = DialogResult.Cancel
+                                    Else
+                                        dialog.Controls.OfType(Of TextBox)().First().Text = text
+                                        dialog.DialogResult = DialogResult.OK
+                                    End If
+                                End Sub
+        answer.Start()
+    End Sub
+
     Protected Shared Function IniValue(ByVal key As String) As String
         For Each line In File.ReadAllLines(IniFile)
             If line.StartsWith(key & "=") Then Return line.Substring(key.Length + 1)
