@@ -9,6 +9,8 @@ Public Class PhotoTests
     Public Sub PhotoIsSavedInEachFileType()
         StartScan()
         Dim folder = NewSaveFolder()
+        ' The shutter sound has no sound device here; the photos must still be taken.
+        scan.CheckBoxSound.Checked = True
         Dim formats() As ImageFormat = {ImageFormat.Bmp, ImageFormat.Jpeg, ImageFormat.Tiff, Nothing, ImageFormat.Png, ImageFormat.Gif}
         For i = 0 To 5
             scan.ComboBox文件类型.SelectedIndex = i
@@ -24,6 +26,7 @@ Public Class PhotoTests
             End Using
         Next
         scan.ComboBox文件类型.SelectedIndex = 0
+        scan.CheckBoxSound.Checked = False
     End Sub
 
     ' S2: grey gives an 8-bit grey image, black-and-white only 0 and 255, and background removal
