@@ -326,6 +326,9 @@ Partial Public Class Scan
             ' A Bitmap loaded from a file keeps that file open until Dispose, which the branches
             ' below call after drawing.
             Dim bmp As Bitmap = New Bitmap(myString)
+            ' libgdiplus stores no resolution in the images it saves and reads 0 back; the
+            ' photos were taken at h_dpi.
+            If bmp.HorizontalResolution = 0 Then bmp.SetResolution(h_dpi, h_dpi)
             Dim pX As Integer
             Dim pY As Integer
             Dim pWidth As Integer
@@ -441,6 +444,7 @@ Partial Public Class Scan
                     Dim myString As String
                     myString = oItem.Name
                     Dim bmp As Bitmap = New Bitmap(myString)
+                    If bmp.HorizontalResolution = 0 Then bmp.SetResolution(h_dpi, h_dpi)
                     Dim pX As Integer
                     Dim pY As Integer
                     Dim pWidth As Integer

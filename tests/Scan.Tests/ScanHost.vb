@@ -117,6 +117,56 @@ Public MustInherit Class ScanHost
         answer.Start()
     End Sub
 
+    ''' <summary>
+    ''' Makes the virtual camera see a white page on the desk (grey, or the given colour) with the
+    ''' given drawing on it.
+    ''' </summary>
+    Protected Shared Sub CameraSees(ByVal draw As Action(Of Graphics), Optional ByVal desk As Integer = 110)
+        Dim view = Path.Combine(Path.GetTempPath(), "view-" & Guid.NewGuid().ToString("N") & ".bmp")
+        Using bmp As New Bitmap(1600, 1200, Imaging.PixelFormat.Format24bppRgb)
+            Using g = Graphics.FromImage(bmp)
+                g.Clear(Color.FromArgb(desk, desk, desk))
+                g.FillRectangle(Brushes.White, 300, 100, 1000, 1000)
+                draw(g)
+            End Using
+            bmp.Save(view, Imaging.ImageFormat.Bmp)
+        End Using
+        Environment.SetEnvironmentVariable("CAMAPI_IMAGE", view)
+    End Sub
+
+    ''' <summary>
+    ''' Runs a command-line tool that writes a PNG and returns the picture.
+    ''' </summary>
+    Protected Shared Function ToolImage(ByVal tool As String, ByVal args As String) As Image
+        Dim png = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".png")
+        Process.Start(New ProcessStartInfo(tool, args & " -o " & png) With {.UseShellExecute = False}).WaitForExit()
+        Return Image.FromFile(png)
+    End Function
+
+    ''' <summary>
+    ''' The PDFs the printer stand-in (cups-pdf) has written into its output folder.
+    ''' </summary>
+    Protected Shared Function PrintedFiles() As Integer
+        Dim user = Environment.UserName
+        Dim home = File.ReadAllLines("/etc/passwd").Select(Function(l) l.Split(":"c)).First(Function(f) f(0) = user)(5)
+        Dim folder = Path.Combine(home, "PDF")
+        Return If(Directory.Exists(folder), Directory.GetFiles(folder, "*.pdf").Length, 0)
+    End Function
+
+    ''' <summary>
+    ''' Pages of a PDF (Nothing when it cannot be opened without a password).
+    ''' </summary>
+    Protected Shared Function PdfPages(ByVal file As String, Optional ByVal password As String = Nothing) As Integer?
+        Try
+            Using pdf = If(password Is Nothing, PdfSharp.Pdf.IO.PdfReader.Open(file, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import),
+                           PdfSharp.Pdf.IO.PdfReader.Open(file, password, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import))
+                Return pdf.PageCount
+            End Using
+        Catch ex As PdfSharp.Pdf.IO.PdfReaderException
+            Return Nothing
+        End Try
+    End Function
+
     Protected Shared Function IniValue(ByVal key As String) As String
         For Each line In File.ReadAllLines(IniFile)
             If line.StartsWith(key & "=") Then Return line.Substring(key.Length + 1)
