@@ -146,9 +146,9 @@ Partial Public Class Scan
     ''' </summary>
     Private Sub Timer智能连拍_Tick(sender As System.Object, e As System.EventArgs) Handles Timer智能连拍.Tick
         Timer智能连拍.Enabled = False
-        ' Detection runs only while startWiseShoot is False. This tick always sets it True, so the
-        ' check runs once until it is cleared again.
-        If startWiseShoot = False Then
+        ' Detection runs only while startWiseShoot is False and WiseShoot is not paused. This tick
+        ' always sets it True, so the check runs once until it is cleared again.
+        If startWiseShoot = False And Not WiseShoot.isStop Then
             Dim len As Integer
             Dim avecolor As Integer
             Dim rec(4) As Integer

@@ -173,8 +173,6 @@ Partial Public Class Scan
             ' and e.Y are measured from that moving panel.
             Panel10.Top = Panel10.Top + (e.Y - Ly)
             Panel10.Left = Panel10.Left + (e.X - Lx)
-            Config.secCamTop = Panel10.Top
-            Config.secCamLeft = Panel10.Left
             ' A negative 图片起始X or 图片起始Y means that much of the picture lies before Panel11's edge.
             ' Only the first check on each axis uses it.
             If 图片起始X < 0 Then
@@ -209,6 +207,8 @@ Partial Public Class Scan
             If Panel10.Left + Panel10.Width > Panel11.Left + Panel11.Width Then
                 Panel10.Left = Panel11.Left + Panel11.Width - Panel10.Width
             End If
+            Config.secCamTop = Panel10.Top
+            Config.secCamLeft = Panel10.Left
         End If
     End Sub
 

@@ -1,7 +1,7 @@
 Public Class WiseShoot
 
     Public count As Integer = 0
-    Dim isStop As Boolean = False
+    Public isStop As Boolean = False
 
     Private Sub WiseShoot_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Runs for every way the dialog closes, including the title bar, so the flag and the main

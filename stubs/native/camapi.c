@@ -1,6 +1,6 @@
 /* Stand-in for CamApi.dll, the document camera's SDK (a device that is not here): a virtual
    camera. CAMAPI_COUNT sets the number of cameras (default 2); CAMAPI_IMAGE / CAMAPI_IMAGE2 name
-   a 24-bit BMP that camera 0 / camera 1 sees, scaled to the frame size and read again when the
+   a 24- or 32-bit BMP that camera 0 / camera 1 sees, scaled to the frame size and read again when the
    file changes. Without one, the camera sees a grey desk with a white page turned a few degrees
    that carries dark lines. Brightness (property 0) and exposure (control 4) change the frames.
    CAMAPI_PID replaces the product id "0c456366"; the settings dialog and focus requests are
@@ -78,15 +78,15 @@ int CAM_EnumFormat(int id, int *formats, unsigned char *path)
     return n;
 }
 
-/* The 24-bit BMP a camera sees, scaled to w x h, rows top-down (BGR). */
+/* The 24- or 32-bit BMP a camera sees, scaled to w x h, rows top-down (BGR). */
 static int load_bmp(const char *file, unsigned char *frame, int w, int h)
 {
     FILE *f = fopen(file, "rb");
     unsigned char head[54], *pixels;
-    int bw, bh, top_down, stride, x, y;
+    int bw, bh, top_down, stride, x, y, bytes;
     if (!f)
         return 0;
-    if (fread(head, 1, 54, f) != 54 || head[0] != 'B' || head[1] != 'M' || head[28] != 24) {
+    if (fread(head, 1, 54, f) != 54 || head[0] != 'B' || head[1] != 'M' || (head[28] != 24 && head[28] != 32)) {
         fclose(f);
         return 0;
     }
@@ -94,7 +94,8 @@ static int load_bmp(const char *file, unsigned char *frame, int w, int h)
     bh = *(int *)(head + 22);
     top_down = bh < 0;
     bh = abs(bh);
-    stride = (bw * 3 + 3) & ~3;
+    bytes = head[28] / 8;
+    stride = (bw * bytes + 3) & ~3;
     pixels = malloc((size_t)stride * bh);
     fseek(f, *(int *)(head + 10), SEEK_SET);
     if (fread(pixels, 1, (size_t)stride * bh, f) != (size_t)stride * bh) {
@@ -107,7 +108,7 @@ static int load_bmp(const char *file, unsigned char *frame, int w, int h)
         int sy = y * bh / h;
         unsigned char *row = pixels + (size_t)stride * (top_down ? sy : bh - 1 - sy);
         for (x = 0; x < w; x++)
-            memcpy(frame + ((size_t)y * w + x) * 3, row + (x * bw / w) * 3, 3);
+            memcpy(frame + ((size_t)y * w + x) * 3, row + (x * bw / w) * bytes, 3);
     }
     free(pixels);
     return 1;
@@ -138,15 +139,16 @@ static void *run_preview(void *arg)
     size_t size = (size_t)pv->w * pv->h * 3;
     unsigned char *view = malloc(size), *frame = malloc(size);
     const char *file = getenv(pv->id == 0 ? "CAMAPI_IMAGE" : "CAMAPI_IMAGE2");
-    time_t loaded = 0;
+    struct timespec loaded = { 0, 0 };
     struct stat st;
     if (!file || !load_bmp(file, view, pv->w, pv->h))
         desk_view(view, pv->w, pv->h);
     while (pv->running) {
         int offset = brightness + (exposure - EXPO_DEFAULT) * 10;
         size_t i;
-        if (file && stat(file, &st) == 0 && st.st_mtime != loaded && load_bmp(file, view, pv->w, pv->h))
-            loaded = st.st_mtime;
+        if (file && stat(file, &st) == 0 && (st.st_mtim.tv_sec != loaded.tv_sec || st.st_mtim.tv_nsec != loaded.tv_nsec) &&
+            load_bmp(file, view, pv->w, pv->h))
+            loaded = st.st_mtim;
         for (i = 0; i < size; i++) {
             int v = view[i] + offset;
             frame[i] = v < 0 ? 0 : v > 255 ? 255 : v;

@@ -1,6 +1,7 @@
 /* Stand-in for shell32.dll: ShellExecuteA and ShellExecuteExA.
    An executable file is run with its parameters; anything else is handed to xdg-open.
-   The verb "properties" prints the file's name, size and modification time. */
+   The verb "properties" prints the file's name, size and modification time. Each call is also
+   appended to the file SHELL32_LOG names, when that is set. */
 #include <stdio.h>
 #include <string.h>
 #include <spawn.h>
@@ -12,6 +13,16 @@
 #include <sys/wait.h>
 
 extern char **environ;
+
+static void report(const char *what, const char *file)
+{
+    const char *log = getenv("SHELL32_LOG");
+    FILE *f;
+    if (log && (f = fopen(log, "a")) != NULL) {
+        fprintf(f, "%s %s\n", what, file);
+        fclose(f);
+    }
+}
 
 typedef struct {
     int cbSize;
@@ -61,6 +72,7 @@ int ShellExecuteA(intptr_t hwnd, const char *op, const char *file, const char *p
     if (pid < 0 || waitpid(pid, &status, 0) < 0 || status != 0)
         return 31; /* SE_ERR_NOASSOC */
     fprintf(stderr, "shell32: %s %s\n", argv[0], file);
+    report(argv[0], file);
     return 42;
 }
 
@@ -74,6 +86,7 @@ int ShellExecuteExA(SHELLEXECUTEINFOA *info)
         strftime(when, sizeof when, "%Y-%m-%d %H:%M:%S", localtime(&st.st_mtime));
         printf("Properties of %s: %lld bytes, modified %s\n", info->lpFile, (long long)st.st_size, when);
         fflush(stdout);
+        report("properties", info->lpFile);
         info->hInstApp = 42;
         return 1;
     }
