@@ -167,6 +167,56 @@ Public MustInherit Class ScanHost
         End Try
     End Function
 
+    ''' <summary>
+    ''' Answers the next showing of a common dialog: prepare fills it in, then its OK button (a
+    ''' private field of Mono's dialog, named by okButton) is pressed, or without one the dialog's
+    ''' window is closed with OK.
+    ''' </summary>
+    Protected Shared Sub AnswerCommonDialog(ByVal dialog As CommonDialog, ByVal okButton As String, ByVal prepare As Action)
+        Dim answer As New Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    Dim form As Form = GetType(CommonDialog).GetField("form", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(dialog)
+                                    If form Is Nothing OrElse Not form.Visible Then Exit Sub
+                                    answer.Stop()
+                                    prepare()
+                                    If okButton Is Nothing Then
+                                        form.DialogResult = DialogResult.OK
+                                    Else
+                                        CType(DialogField(dialog, okButton).GetValue(dialog), Button).PerformClick()
+                                    End If
+                                End Sub
+        answer.Start()
+    End Sub
+
+    Protected Shared Function DialogField(ByVal dialog As CommonDialog, ByVal name As String) As Reflection.FieldInfo
+        Dim type = dialog.GetType()
+        While type.GetField(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic) Is Nothing
+            type = type.BaseType
+        End While
+        Return type.GetField(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+    End Function
+
+    ''' <summary>
+    ''' Closes the next window other than Scan that is shown (a message box or a preview) and
+    ''' returns a function telling whether that happened.
+    ''' </summary>
+    Protected Function CloseNextWindow() As Func(Of Boolean)
+        Dim closed = False
+        Dim answer As New Timer With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each window In Application.OpenForms.Cast(Of Form)().ToList()
+                                        If window IsNot scan AndAlso window.Visible AndAlso (window.Modal OrElse window.GetType().Name.Contains("MessageBox")) Then
+                                            answer.Stop()
+                                            window.Close()
+                                            closed = True
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        answer.Start()
+        Return Function() closed
+    End Function
+
     Protected Shared Function IniValue(ByVal key As String) As String
         For Each line In File.ReadAllLines(IniFile)
             If line.StartsWith(key & "=") Then Return line.Substring(key.Length + 1)

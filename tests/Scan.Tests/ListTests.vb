@@ -1,0 +1,161 @@
+Public Class ListTests
+    Inherits ScanHost
+
+    Private ReadOnly shellLog As String = Path.GetTempFileName()
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("SHELL32_LOG", shellLog)
+    End Sub
+
+    Public Overrides Sub Dispose()
+        MyBase.Dispose()
+        Environment.SetEnvironmentVariable("SHELL32_LOG", Nothing)
+    End Sub
+
+    Private Sub SelectItems(ParamArray ByVal indexes() As Integer)
+        scan.ListView1.SelectedItems.Clear()
+        For Each i In indexes
+            scan.ListView1.Items(i).Selected = True
+        Next
+    End Sub
+
+    ' S20: each menu entry acts on the listed file.
+    <Fact>
+    Public Sub MenuEntriesActOnTheListedFiles()
+        StartScan()
+        Dim folder = NewSaveFolder()
+        scan.ComboBox文件类型.SelectedIndex = 0
+        Dim first = TakePhoto(), second = TakePhoto()
+        SelectItems(0)
+        scan.打开ToolStripMenuItem.PerformClick()
+        Run("ListView1_DoubleClick", scan.ListView1, EventArgs.Empty)
+        scan.属性ToolStripMenuItem.PerformClick()
+        Dim shell = File.ReadAllLines(shellLog)
+        Assert.Equal({"xdg-open " & first, "xdg-open " & first, "properties " & first}, shell)
+
+        scan.复制ToolStripMenuItem.PerformClick()
+        Assert.Equal({first}, CType(Clipboard.GetDataObject().GetData("FileNameW"), String()))
+
+        scan.重命名ToolStripMenuItem.PerformClick()
+        Run("ListView1_AfterLabelEdit", scan.ListView1, New LabelEditEventArgs(0, "renamed.bmp"))
+        Dim renamed = Path.Combine(folder, "renamed.bmp")
+        Assert.True(File.Exists(renamed))
+        Assert.Equal(renamed, scan.ListView1.Items(0).Name)
+        scan.ListView1.Items(0).Text = "renamed.bmp"
+        For Each refused In {"a?b", Path.GetFileName(second)}
+            ' An existing name is refused with a message box.
+            Dim closed = If(refused = "a?b", Function() True, CloseNextWindow())
+            scan.重命名ToolStripMenuItem.PerformClick()
+            scan.ListView1.Items(0).Text = refused
+            Run("ListView1_AfterLabelEdit", scan.ListView1, New LabelEditEventArgs(0, refused))
+            Run("ListView1_MouseMove", scan.ListView1, New MouseEventArgs(MouseButtons.None, 0, 1, 1, 0))
+            Assert.Equal("renamed.bmp", scan.ListView1.Items(0).Text)
+            Assert.True(File.Exists(renamed) AndAlso File.Exists(second))
+            Assert.True(closed())
+        Next
+
+        scan.ToolStripMenuItem全选.PerformClick()
+        Assert.Equal(2, scan.ListView1.SelectedItems.Count)
+
+        SelectItems(0)
+        Dim printed = PrintedFiles()
+        AnswerCommonDialog(scan.PrintDialog1, "accept_button", Sub() Return)
+        scan.ToolStripMenuItem1.PerformClick()
+        Assert.True(WaitFor(Function() PrintedFiles() = printed + 1, 30000), "nothing printed")
+
+        Dim previewed = CloseNextWindow()
+        scan.ToolStripMenuItem2.PerformClick()
+        Assert.True(previewed())
+
+        SelectItems(1)
+        scan.删除ToolStripMenuItem.PerformClick()
+        Assert.False(File.Exists(second))
+        Assert.Equal(1, scan.ListView1.Items.Count)
+        Assert.Equal(1, scan.ImageList1.Images.Count)
+    End Sub
+
+    ' Pictures to load, export and print: two BMPs, a PNG and a GIF.
+    Private Function Pictures(ByVal folder As String) As String()
+        Dim files = {"a.bmp", "b.bmp", "c.png", "d.gif"}.Select(Function(n) Path.Combine(folder, n)).ToArray()
+        For i = 0 To files.Length - 1
+            Using picture As New Bitmap(400 + i * 100, 300)
+                Using g = Graphics.FromImage(picture)
+                    g.Clear(Color.FromArgb(50 * i, 100, 200))
+                End Using
+                picture.Save(files(i), {Imaging.ImageFormat.Bmp, Imaging.ImageFormat.Bmp, Imaging.ImageFormat.Png, Imaging.ImageFormat.Gif}(i))
+            End Using
+        Next
+        Return files
+    End Function
+
+    ' S21: loaded pictures are listed; the PDF export takes the BMPs and PNG (not the GIF) as one
+    ' PDF and, without 保留素材, deletes and unlists the selection; the TIFF export writes the TIFF and opens
+    ' it (libgdiplus cannot add frames: SaveAdd is not implemented, so it holds the first picture).
+    <Fact>
+    Public Sub LoadAndExport()
+        StartScan()
+        Dim folder = NewSaveFolder()
+        Dim files = Pictures(Path.Combine(folder))
+        ' The picked files go into the dialog's list of names; closing its window must not count as
+        ' Cancel.
+        AnswerCommonDialog(scan.OpenFileDialog1, Nothing,
+                           Sub()
+                               DialogField(scan.OpenFileDialog1, "fileNames").SetValue(scan.OpenFileDialog1, files)
+                               DialogField(scan.OpenFileDialog1, "disable_form_closed_event").SetValue(scan.OpenFileDialog1, True)
+                           End Sub)
+        scan.ButtonLoad.PerformClick()
+        Assert.Equal(4, scan.ListView1.Items.Count)
+        Assert.Equal(4, scan.ImageList1.Images.Count)
+        Assert.Equal(files(2), scan.ListView1.Items(2).Name)
+
+        SelectItems(0, 1, 2, 3)
+        scan.ButtonTIF.PerformClick()
+        Dim tiff = Directory.GetFiles(folder, "*.tiff").Single()
+        Using frames = Image.FromFile(tiff)
+            Assert.Equal(New Size(400, 300), frames.Size)
+        End Using
+        Assert.Contains("xdg-open " & tiff, File.ReadAllText(shellLog))
+
+        scan.CheckBox保留素材.Checked = False
+        SelectItems(0, 1, 2, 3)
+        CloseNextWindow()
+        scan.ButtonPDF.PerformClick()
+        Assert.Equal(3, PdfPages(Directory.GetFiles(folder, "*.pdf").Single()))
+        Assert.False(File.Exists(files(0)) OrElse File.Exists(files(2)))
+        Assert.Equal(0, scan.ListView1.Items.Count)
+        scan.CheckBox保留素材.Checked = True
+    End Sub
+
+    ' SaveMultipage: one picture gives a one-frame TIFF.
+    <Fact>
+    Public Sub SingleTiffHasOneFrame()
+        scan = Global.Scan.My.MyProject.Forms.Scan
+        Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Dim tiff = Path.Combine(folder, "one.tiff")
+        Assert.True(scan.SaveMultipage(New List(Of String) From {Pictures(folder)(0)}, tiff))
+        Using frames = Image.FromFile(tiff)
+            Assert.Equal(1, frames.GetFrameCount(Imaging.FrameDimension.Page))
+        End Using
+        scan.Dispose()
+    End Sub
+
+    ' S19: a chosen folder becomes the save folder, empties the list, takes the next photo and
+    ' is still the save folder after a restart.
+    <Fact>
+    Public Sub BrowsedFolderIsKept()
+        StartScan()
+        TakePhoto()
+        Dim chosen = Path.Combine(Path.GetTempPath(), "chosen-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(chosen)
+        scan.TabControl1.SelectedTab = scan.TabPage2
+        AnswerCommonDialog(scan.FolderBrowserDialog1, "okButton", Sub() scan.FolderBrowserDialog1.SelectedPath = chosen)
+        scan.Button浏览.PerformClick()
+        Assert.Equal(chosen, scan.TextBox文件目录.Text)
+        Assert.Equal(0, scan.ListView1.Items.Count)
+        Assert.Equal(chosen, Path.GetDirectoryName(TakePhoto()))
+        CloseScan()
+        StartScan()
+        Assert.Equal(chosen, scan.TextBox文件目录.Text)
+    End Sub
+End Class
