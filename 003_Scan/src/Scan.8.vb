@@ -340,6 +340,8 @@ Partial Public Class Scan
             pY = PrintDialog1.PrinterSettings.DefaultPageSettings.PrintableArea.Top
             pWidth = PrintDialog1.PrinterSettings.DefaultPageSettings.PrintableArea.Right - PrintDialog1.PrinterSettings.DefaultPageSettings.PrintableArea.Left
             pHeight = PrintDialog1.PrinterSettings.DefaultPageSettings.PrintableArea.Bottom - PrintDialog1.PrinterSettings.DefaultPageSettings.PrintableArea.Top
+            ' Mono leaves PrintableArea empty; the whole paper is the printable area there.
+            If pWidth = 0 Then pWidth = PrintDialog1.PrinterSettings.DefaultPageSettings.PaperSize.Width : pHeight = PrintDialog1.PrinterSettings.DefaultPageSettings.PaperSize.Height
             ' Landscape is a Boolean, and converting it to Integer gives -1 for True and 0 for
             ' False, so the tests below compare against 0 and never against 1.
             landscape = PrintDialog1.PrinterSettings.DefaultPageSettings.Landscape
@@ -454,6 +456,7 @@ Partial Public Class Scan
                     pY = PrintDialog1.PrinterSettings.DefaultPageSettings.PrintableArea.Top
                     pWidth = PrintDialog1.PrinterSettings.DefaultPageSettings.PrintableArea.Right - PrintDialog1.PrinterSettings.DefaultPageSettings.PrintableArea.Left
                     pHeight = PrintDialog1.PrinterSettings.DefaultPageSettings.PrintableArea.Bottom - PrintDialog1.PrinterSettings.DefaultPageSettings.PrintableArea.Top
+                    If pWidth = 0 Then pWidth = PrintDialog1.PrinterSettings.DefaultPageSettings.PaperSize.Width : pHeight = PrintDialog1.PrinterSettings.DefaultPageSettings.PaperSize.Height
 
                     landscape = PrintDialog1.PrinterSettings.DefaultPageSettings.Landscape
                     Dim pX2 As Integer

@@ -159,3 +159,64 @@ Public Class ListTests
         Assert.Equal(chosen, scan.TextBox文件目录.Text)
     End Sub
 End Class
+
+Public Class PrintPageTests
+    Inherits ScanHost
+
+    ' PrintDocument1_PrintPage: "fit" scales a large picture to the page (turned to the page's
+    ' orientation), "1:1" prints it at its size in inches from its DPI, centred.
+    <Theory>
+    <InlineData(2, False)>
+    <InlineData(3, True)>
+    Public Sub PictureIsFittedOrPrintedAtItsSize(ByVal printType As Integer, ByVal landscape As Boolean)
+        StartScan()
+        Dim picture = Path.Combine(Path.GetTempPath(), "print-" & Guid.NewGuid().ToString("N") & ".bmp")
+        Using bmp As New Bitmap(3000, 2000)
+            Using g = Graphics.FromImage(bmp)
+                g.Clear(Color.Red)
+            End Using
+            bmp.Save(picture, Imaging.ImageFormat.Bmp)
+        End Using
+        SetField("print_type", printType)
+        SetField("printpath", picture)
+        SetField("isCopytoprint", True)
+        Dim settings = scan.PrintDialog1.PrinterSettings.DefaultPageSettings
+        settings.Landscape = landscape
+        ' Mono leaves the printable area empty; the program then lays out on the whole paper.
+        Dim area = If(settings.PrintableArea.Width = 0, New SizeF(settings.PaperSize.Width, settings.PaperSize.Height), settings.PrintableArea.Size)
+        Dim page = If(landscape, New Size(CInt(area.Height), CInt(area.Width)), New Size(CInt(area.Width), CInt(area.Height)))
+        Using sheet As New Bitmap(page.Width, page.Height)
+            Using g = Graphics.FromImage(sheet)
+                g.Clear(Color.White)
+                scan.PrintDocument1_PrintPage(Nothing, New Printing.PrintPageEventArgs(g, Rectangle.Empty, New Rectangle(Point.Empty, page), settings))
+            End Using
+            Dim expected As Size
+            If printType = 2 Then
+                ' Turned upright for the portrait page: 2000 x 3000 fitted to the page.
+                expected = If(2000 / 3000 < page.Width / page.Height, New Size(page.Height * 2000 / 3000, page.Height), New Size(page.Width, page.Width * 3000 / 2000))
+            Else
+                Dim dpi As Integer = Field("h_dpi")
+                expected = New Size(3000 * 100 / dpi, 2000 * 100 / dpi)
+            End If
+            Dim drawn = RedArea(sheet)
+            Assert.InRange(drawn.Width, Math.Min(expected.Width, page.Width) - 2, Math.Min(expected.Width, page.Width) + 2)
+            Assert.InRange(drawn.Height, Math.Min(expected.Height, page.Height) - 2, Math.Min(expected.Height, page.Height) + 2)
+            Assert.InRange(drawn.Left + drawn.Width \ 2, page.Width \ 2 - 2, page.Width \ 2 + 2)
+        End Using
+        scan.PrintDialog1.PrinterSettings.DefaultPageSettings.Landscape = False
+    End Sub
+
+    Private Shared Function RedArea(ByVal sheet As Bitmap) As Rectangle
+        Dim left = sheet.Width, top = sheet.Height, right = -1, bottom = -1
+        For y = 0 To sheet.Height - 1
+            For x = 0 To sheet.Width - 1 Step 2
+                Dim c = sheet.GetPixel(x, y)
+                If c.R > 200 AndAlso c.G < 60 Then
+                    left = Math.Min(left, x) : right = Math.Max(right, x)
+                    top = Math.Min(top, y) : bottom = Math.Max(bottom, y)
+                End If
+            Next
+        Next
+        Return Rectangle.FromLTRB(left, top, right + 2, bottom + 1)
+    End Function
+End Class
