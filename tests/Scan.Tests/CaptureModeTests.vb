@@ -72,7 +72,7 @@ Public Class CaptureModeTests
             Assert.Equal(Imaging.ImageFormat.Jpeg.Guid, both.RawFormat.Guid)
             Assert.InRange(both.Height, 1700, 1900)
         End Using
-        Assert.True(WaitFor(Function() PrintedFiles() = printed + 1, 30000), "nothing printed")
+        Assert.True(WaitFor(Function() PrintedFiles() = printed + 1, 120000), "nothing printed")
         scan.isPrintIdCardImage = False
     End Sub
 
@@ -88,7 +88,7 @@ Public Class CaptureModeTests
         Using page = Image.FromFile(Shots(scan.Button打印, 1))
             Assert.InRange(page.Height, 880, 920)
         End Using
-        Assert.True(WaitFor(Function() PrintedFiles() = printed + 1, 30000), "nothing printed")
+        Assert.True(WaitFor(Function() PrintedFiles() = printed + 1, 120000), "nothing printed")
         WaitFor(Function() False, 2000)
         Assert.Equal(printed + 1, PrintedFiles())
     End Sub

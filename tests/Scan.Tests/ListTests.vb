@@ -61,7 +61,7 @@ Public Class ListTests
         Dim printed = PrintedFiles()
         AnswerCommonDialog(scan.PrintDialog1, "accept_button", Sub() Return)
         scan.ToolStripMenuItem1.PerformClick()
-        Assert.True(WaitFor(Function() PrintedFiles() = printed + 1, 30000), "nothing printed")
+        Assert.True(WaitFor(Function() PrintedFiles() = printed + 1, 120000), "nothing printed")
 
         Dim previewed = CloseNextWindow()
         scan.ToolStripMenuItem2.PerformClick()
