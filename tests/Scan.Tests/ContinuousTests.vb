@@ -8,9 +8,6 @@ Public Class ContinuousTests
     End Sub
 
     Public Overrides Sub Dispose()
-        For Each window As Form In {Global.Scan.My.MyProject.Forms.WiseShoot, Global.Scan.My.MyProject.Forms.TimingShot}
-            window.Close()
-        Next
         MyBase.Dispose()
         Environment.SetEnvironmentVariable("CAMAPI_LOG", Nothing)
         Environment.SetEnvironmentVariable("CAMAPI_IMAGE", Nothing)

@@ -17,6 +17,11 @@ Public MustInherit Class ScanHost
     End Sub
 
     Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        ' Scan's other windows (some stay on top) are closed first, so none covers the next test's
+        ' preview.
+        For Each window In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot scan).ToList()
+            window.Close()
+        Next
         If scan IsNot Nothing AndAlso Not scan.IsDisposed Then CloseScan()
     End Sub
 
