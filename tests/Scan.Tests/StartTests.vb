@@ -20,7 +20,9 @@ Public Class StartTests
         StartScan()
         Assert.Equal("2000*1600", scan.ComboBox主头分辨率.Items(0))
         Assert.Equal(1600, CInt(Field("ImgWidth")))
-        Assert.True(WaitFor(Function() PanelPixel(scan.Panel11.Width \ 2, scan.Panel11.Height \ 2).R < 245))
+        Assert.True(WaitFor(Function() PanelPixel(scan.Panel11.Width \ 2, scan.Panel11.Height \ 2).R < 245),
+                    "panel shows " & PanelPixel(scan.Panel11.Width \ 2, scan.Panel11.Height \ 2).ToString() & ", goflag " & CStr(Field("goflag")) &
+                    ", windows " & String.Join(",", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.Name & f.Visible & f.Bounds.ToString())))
         Assert.Equal("IMG", IniValue("NameRule"))
         Assert.Equal("80", IniValue("ImgQuality"))
         Assert.Equal(scan.TextBox文件目录.Text, My.Computer.Registry.CurrentUser.OpenSubKey("ljbpathconfig").GetValue("savepath"))
