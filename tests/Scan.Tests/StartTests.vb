@@ -21,7 +21,7 @@ Public Class StartTests
         Assert.Equal("2000*1600", scan.ComboBox主头分辨率.Items(0))
         Assert.Equal(1600, CInt(Field("ImgWidth")))
         Assert.True(WaitFor(Function() PanelPixel(scan.Panel11.Width \ 2, scan.Panel11.Height \ 2).R < 245),
-                    "panel shows " & PanelPixel(scan.Panel11.Width \ 2, scan.Panel11.Height \ 2).ToString() & , goflag " & CStr(Field("goflag")) & ", back buffer " & CType(Field("bm_All"), Bitmap).GetPixel(scan.Panel11.Width \ 2, scan.Panel11.Height \ 2).ToString() &
+                    "panel shows " & PanelPixel(scan.Panel11.Width \ 2, scan.Panel11.Height \ 2).ToString() & ", goflag " & CStr(Field("goflag")) & ", back buffer " & CType(Field("bm_All"), Bitmap).GetPixel(scan.Panel11.Width \ 2, scan.Panel11.Height \ 2).ToString() &
                     ", scale " & CStr(Field("放大倍数")) & " start " & CStr(Field("图片起始X")) & "," & CStr(Field("图片起始Y")) & " panel " & scan.Panel11.Bounds.ToString() &
                     ", windows " & String.Join(",", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.Name & f.Visible & f.Bounds.ToString())))
         Assert.Equal("IMG", IniValue("NameRule"))
