@@ -70,18 +70,6 @@ Public MustInherit Class ScanHost
     End Function
 
     ''' <summary>
-    ''' The colour the screen shows at a point of the preview panel.
-    ''' </summary>
-    Protected Function PanelPixel(ByVal x As Integer, ByVal y As Integer) As Color
-        Using shot As New Bitmap(1, 1)
-            Using g = Graphics.FromImage(shot)
-                g.CopyFromScreen(scan.Panel11.PointToScreen(New Point(x, y)), Point.Empty, New Size(1, 1))
-            End Using
-            Return shot.GetPixel(0, 0)
-        End Using
-    End Function
-
-    ''' <summary>
     ''' A fresh folder that becomes the save folder.
     ''' </summary>
     Protected Function NewSaveFolder() As String

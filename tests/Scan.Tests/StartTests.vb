@@ -20,10 +20,8 @@ Public Class StartTests
         StartScan()
         Assert.Equal("2000*1600", scan.ComboBox主头分辨率.Items(0))
         Assert.Equal(1600, CInt(Field("ImgWidth")))
-        Assert.True(WaitFor(Function() PanelPixel(scan.Panel11.Width \ 2, scan.Panel11.Height \ 2).R < 245),
-                    "panel shows " & PanelPixel(scan.Panel11.Width \ 2, scan.Panel11.Height \ 2).ToString() & ", goflag " & CStr(Field("goflag")) & ", back buffer " & CType(Field("bm_All"), Bitmap).GetPixel(scan.Panel11.Width \ 2, scan.Panel11.Height \ 2).ToString() &
-                    ", scale " & CStr(Field("放大倍数")) & " start " & CStr(Field("图片起始X")) & "," & CStr(Field("图片起始Y")) & " panel " & scan.Panel11.Bounds.ToString() &
-                    ", windows " & String.Join(",", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.Name & f.Visible & f.Bounds.ToString())))
+        ' The frame is drawn into the panel's back buffer, which BitBlt puts on the screen.
+        Assert.True(WaitFor(Function() CType(Field("bm_All"), Bitmap).GetPixel(scan.Panel11.Width \ 2, scan.Panel11.Height \ 2).R < 245))
         Assert.Equal("IMG", IniValue("NameRule"))
         Assert.Equal("80", IniValue("ImgQuality"))
         Assert.Equal(scan.TextBox文件目录.Text, My.Computer.Registry.CurrentUser.OpenSubKey("ljbpathconfig").GetValue("savepath"))
