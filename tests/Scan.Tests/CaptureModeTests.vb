@@ -12,7 +12,6 @@ Public Class CaptureModeTests
     Private Function Shots(ByVal button As Button, ByVal presses As Integer, Optional ByVal items As Integer = 1) As String
         Dim count = scan.ListView1.Items.Count
         For i = 1 To presses
-            Dim before = scan.ListView1.Items.Count
             button.PerformClick()
             WaitFor(Function() Not CBool(Field("OtherType_Capture")) AndAlso Not CBool(Field("isGetBmp")))
             WaitFor(Function() False, 300)

@@ -99,9 +99,7 @@ Public Class ContinuousTests
         scan.Button副头设置.PerformClick()
         Assert.Contains("settings of camera 1", File.ReadAllText(cameraLog))
         ' The picture is dragged to the preview's top-left corner, then merged there.
-        Mouse("OnMouseDown", New Point(10, 10), MouseButtons.Left)
-        Mouse("OnMouseMove", New Point(-5000, -5000), MouseButtons.Left)
-        Mouse("OnMouseUp", New Point(-5000, -5000), MouseButtons.Left)
+        Drag(scan.Panel10, New Point(10, 10), New Point(-5000, -5000))
         scan.CheckBox与主画合并.Checked = True
         Using photo = New Bitmap(TakePhoto())
             Assert.Equal(Color.Red.ToArgb(), photo.GetPixel(10, 10).ToArgb())
@@ -130,18 +128,11 @@ Public Class ContinuousTests
         StartScan()
         scan.CheckBox打开副摄像头.Checked = True
         For Each target In {New Point(-5000, -5000), New Point(5000, 5000)}
-            Mouse("OnMouseDown", New Point(10, 10), MouseButtons.Left)
-            Mouse("OnMouseMove", target, MouseButtons.Left)
-            Mouse("OnMouseUp", target, MouseButtons.Left)
+            Drag(scan.Panel10, New Point(10, 10), target)
             Assert.InRange(scan.Panel10.Left, scan.Panel11.Left, scan.Panel11.Right - scan.Panel10.Width)
             Assert.InRange(scan.Panel10.Top, scan.Panel11.Top, scan.Panel11.Bottom - scan.Panel10.Height)
             Assert.Equal(scan.Panel10.Location, New Point(scan.Config.secCamLeft, scan.Config.secCamTop))
         Next
         scan.CheckBox打开副摄像头.Checked = False
-    End Sub
-
-    Private Sub Mouse(ByVal handler As String, ByVal at As Point, ByVal button As MouseButtons)
-        GetType(Control).GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).
-            Invoke(scan.Panel10, {New MouseEventArgs(button, 1, at.X, at.Y, 0)})
     End Sub
 End Class

@@ -70,12 +70,12 @@ Public Class CutTests
         StartScan()
         NewSaveFolder()
         scan.ToolStripButton裁剪.PerformClick()
-        Drag(PanelPoint(400, 300), PanelPoint(800, 700))
+        Drag(scan.Panel11, PanelPoint(400, 300), PanelPoint(800, 700))
         AssertBox(400, 300, 800, 700)
-        Drag(PanelPoint(600, 500), PanelPoint(700, 540))
+        Drag(scan.Panel11, PanelPoint(600, 500), PanelPoint(700, 540))
         AssertBox(500, 340, 900, 740)
         Dim box As Rectangle = Field("RcDraw")
-        Drag(PanelPoint((box.Right + 2) * 4, (box.Bottom + 2) * 4), PanelPoint((box.Right + 2) * 4 + 100, (box.Bottom + 2) * 4 + 60))
+        Drag(scan.Panel11, PanelPoint((box.Right + 2) * 4, (box.Bottom + 2) * 4), PanelPoint((box.Right + 2) * 4 + 100, (box.Bottom + 2) * 4 + 60))
         AssertBox(500, 340, 1000, 800)
         Dim area() As Integer = Field("re")
         Using frame = CType(CType(Field("bm"), Bitmap).Clone(), Bitmap), photo = New Bitmap(TakePhoto())
@@ -95,17 +95,6 @@ Public Class CutTests
         Dim offsetY = If(startY < 0, -startY, -startY * scale / 100)
         Return New Point(CInt(x * scale / 100 + offsetX), CInt(y * scale / 100 + offsetY))
     End Function
-
-    Private Sub Drag(ByVal from As Point, ByVal [to] As Point)
-        Mouse("OnMouseDown", from, MouseButtons.Left)
-        Mouse("OnMouseMove", [to], MouseButtons.Left)
-        Mouse("OnMouseUp", [to], MouseButtons.Left)
-    End Sub
-
-    Private Sub Mouse(ByVal handler As String, ByVal at As Point, ByVal button As MouseButtons)
-        GetType(Control).GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).
-            Invoke(scan.Panel11, {New MouseEventArgs(button, 1, at.X, at.Y, 0)})
-    End Sub
 
     ' The box in frame pixels, within the quarter-pixel grid and the panel's rounding.
     Private Sub AssertBox(ByVal left As Integer, ByVal top As Integer, ByVal right As Integer, ByVal bottom As Integer)

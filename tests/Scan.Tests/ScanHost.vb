@@ -57,6 +57,23 @@ Public MustInherit Class ScanHost
         WaitFor(Function() False, 500)
     End Sub
 
+    ''' <summary>
+    ''' Raises a mouse event on a control as the mouse would.
+    ''' </summary>
+    Protected Shared Sub Mouse(ByVal target As Control, ByVal handler As String, ByVal at As Point, ByVal button As MouseButtons)
+        GetType(Control).GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).
+            Invoke(target, {New MouseEventArgs(button, 1, at.X, at.Y, 0)})
+    End Sub
+
+    ''' <summary>
+    ''' Presses the left button on a control, moves to another point and lets go.
+    ''' </summary>
+    Protected Shared Sub Drag(ByVal target As Control, ByVal from As Point, ByVal [to] As Point)
+        Mouse(target, "OnMouseDown", from, MouseButtons.Left)
+        Mouse(target, "OnMouseMove", [to], MouseButtons.Left)
+        Mouse(target, "OnMouseUp", [to], MouseButtons.Left)
+    End Sub
+
     Protected Function Field(ByVal name As String) As Object
         Return GetType(Global.Scan.Scan).GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(scan)
     End Function
