@@ -115,7 +115,7 @@ Public Class PublicBoard
         Me.StartPosition = FormStartPosition.Manual
         Me.Top = Screen.PrimaryScreen.WorkingArea.Height - Me.Height
         Me.Left = Screen.PrimaryScreen.WorkingArea.Width - Me.Width
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("Scan")
             ' ProcessName has no ".exe" extension.
             If pa.ProcessName = "Scan" Then
 
@@ -133,21 +133,21 @@ Public Class PublicBoard
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         ' Each launcher first closes the other viewers. CloseMainWindow only asks a process to
         ' close, and Exit For stops after the first instance of each name.
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("Scan")
             If pa.ProcessName = "Scan" Then
                 pa.CloseMainWindow()
                 Exit For
             End If
 
         Next
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("ImgContrast")
             If pa.ProcessName = "ImgContrast" Then
                 pa.CloseMainWindow()
                 Exit For
             End If
 
         Next
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("Browser")
             If pa.ProcessName = "Browser" Then
                 pa.CloseMainWindow()
                 Exit For
@@ -155,7 +155,7 @@ Public Class PublicBoard
 
         Next
         ' An already running ShowPiece is left as it is rather than started again.
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("ShowPiece")
             If pa.ProcessName = "ShowPiece" Then
 
                 Return
@@ -168,38 +168,38 @@ Public Class PublicBoard
     End Sub
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         ' On exit, every instance of each listed program is asked to close, not just the first.
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("ImgContrast")
             If pa.ProcessName = "ImgContrast" Then
                 pa.CloseMainWindow()
 
             End If
 
         Next
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("ShowPiece")
             If pa.ProcessName = "ShowPiece" Then
                 pa.CloseMainWindow()
 
             End If
         Next
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("Board")
             If pa.ProcessName = "Board" Then
                 pa.CloseMainWindow()
 
             End If
         Next
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("Scan")
             If pa.ProcessName = "Scan" Then
                 pa.CloseMainWindow()
 
             End If
         Next
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("POWERPNT")
             If pa.ProcessName = "POWERPNT" Then
                 pa.CloseMainWindow()
 
             End If
         Next
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("Browser")
             If pa.ProcessName = "Browser" Then
                 pa.CloseMainWindow()
 
@@ -236,21 +236,21 @@ Public Class PublicBoard
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("ShowPiece")
             If pa.ProcessName = "ShowPiece" Then
                 pa.CloseMainWindow()
 
                 Exit For
             End If
         Next
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("ImgContrast")
             If pa.ProcessName = "ImgContrast" Then
                 pa.CloseMainWindow()
 
                 Exit For
             End If
         Next
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("Browser")
             If pa.ProcessName = "Browser" Then
                 pa.CloseMainWindow()
 
@@ -258,7 +258,7 @@ Public Class PublicBoard
             End If
 
         Next
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("Scan")
             If pa.ProcessName = "Scan" Then
 
                 Return
@@ -335,7 +335,7 @@ Public Class PublicBoard
     End Sub
 
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("ShowPiece")
             If pa.ProcessName = "ShowPiece" Then
                 pa.CloseMainWindow()
 
@@ -343,14 +343,14 @@ Public Class PublicBoard
             End If
         Next
 
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("ImgContrast")
             If pa.ProcessName = "ImgContrast" Then
                 pa.CloseMainWindow()
 
                 Exit For
             End If
         Next
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("Scan")
             If pa.ProcessName = "Scan" Then
                 pa.CloseMainWindow()
 
@@ -358,7 +358,7 @@ Public Class PublicBoard
             End If
         Next
 
-        For Each pa As Process In Process.GetProcesses()
+        For Each pa As Process In Process.GetProcessesByName("Browser")
             If pa.ProcessName = "Browser" Then
 
                 Return

@@ -203,6 +203,13 @@ Partial Public Class Scan
         Dim count As Integer = 0
 
         For Each proc As System.Diagnostics.Process In System.Diagnostics.Process.GetProcesses() '获取所有进程
+            ' Under Mono the name is read after the list is made (then kept) and throws for a
+            ' process that has ended meanwhile: such a process is skipped.
+            Try
+                If proc.ProcessName Is Nothing Then Continue For
+            Catch ex As InvalidOperationException
+                Continue For
+            End Try
             If proc.ProcessName = "SyvolioScan_Window_2010" Then
                 count = count + 1
             End If
@@ -223,7 +230,7 @@ Partial Public Class Scan
         ' When more than one process has this name, the first match in enumeration order is
         ' killed. That need not be a different instance from this one.
         If count > 1 Then
-            For Each proce As System.Diagnostics.Process In System.Diagnostics.Process.GetProcesses() '获取所有进程
+            For Each proce As System.Diagnostics.Process In System.Diagnostics.Process.GetProcessesByName("SyvolioScan_Window_2010") '获取所有进程
                 If proce.ProcessName = "SyvolioScan_Window_2010" Then
                     proce.Kill()
                     Exit For

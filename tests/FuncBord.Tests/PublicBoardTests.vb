@@ -137,6 +137,20 @@ Public Class PublicBoardTests
         Assert.Single(Process.GetProcessesByName("Browser"))
     End Sub
 
+    ' F5 and F6 while short-lived processes end during the look-ups: the toolbar stays open.
+    <Fact>
+    Public Sub ButtonsKeepWorkingWhileProcessesEnd()
+        Dim churn = Process.Start("/bin/sh", "-c ""while :; do /bin/true; done""")
+        board.Show()
+        For i = 1 To 5
+            board.Button6.PerformClick()
+            board.Button4.PerformClick()
+        Next
+        churn.Kill()
+        Assert.True(board.Visible)
+        Assert.True(Running("ShowPiece"))
+    End Sub
+
     ' F7: exit ends every named program, closes the toolbar and turns off the registry's light.
     <Fact>
     Public Sub ExitEndsEverythingAndTurnsTheLightOff()
