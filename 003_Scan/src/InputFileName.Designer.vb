@@ -31,6 +31,7 @@ Partial Class InputFileName
         'Label1
         '
         Me.Label1.Name = "Label1"
+        Me.Label1.TabIndex = 0
         Me.Label1.AutoSize = True
         Me.Label1.Location = New System.Drawing.Point(12, 18)
         Me.Label1.Text = "文件名:"
@@ -38,12 +39,14 @@ Partial Class InputFileName
         'TextBox1
         '
         Me.TextBox1.Name = "TextBox1"
+        Me.TextBox1.TabIndex = 1
         Me.TextBox1.Location = New System.Drawing.Point(70, 14)
         Me.TextBox1.Size = New System.Drawing.Size(210, 21)
         '
         'Button确定
         '
         Me.Button确定.Name = "Button确定"
+        Me.Button确定.TabIndex = 2
         Me.Button确定.Location = New System.Drawing.Point(120, 60)
         Me.Button确定.Size = New System.Drawing.Size(75, 23)
         Me.Button确定.Text = "确定"
@@ -52,6 +55,7 @@ Partial Class InputFileName
         'Button取消
         '
         Me.Button取消.Name = "Button取消"
+        Me.Button取消.TabIndex = 3
         Me.Button取消.Location = New System.Drawing.Point(205, 60)
         Me.Button取消.Size = New System.Drawing.Size(75, 23)
         Me.Button取消.Text = "取消"

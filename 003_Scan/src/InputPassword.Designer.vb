@@ -30,6 +30,7 @@ Partial Class InputPassword
         'Label1
         '
         Me.Label1.Name = "Label1"
+        Me.Label1.TabIndex = 0
         Me.Label1.AutoSize = True
         Me.Label1.Location = New System.Drawing.Point(12, 18)
         Me.Label1.Text = "密码:"
@@ -37,6 +38,7 @@ Partial Class InputPassword
         'TextBox1
         '
         Me.TextBox1.Name = "TextBox1"
+        Me.TextBox1.TabIndex = 1
         Me.TextBox1.Location = New System.Drawing.Point(70, 14)
         Me.TextBox1.Size = New System.Drawing.Size(210, 21)
         Me.TextBox1.UseSystemPasswordChar = True
@@ -44,6 +46,7 @@ Partial Class InputPassword
         'Button确定
         '
         Me.Button确定.Name = "Button确定"
+        Me.Button确定.TabIndex = 2
         Me.Button确定.Location = New System.Drawing.Point(205, 60)
         Me.Button确定.Size = New System.Drawing.Size(75, 23)
         Me.Button确定.Text = "确定"

@@ -8,6 +8,7 @@ Public Class MultiPDFDlg
         If Scan.thePdfCount > 0 Then
             Scan.pdf_end()
             Scan.PdfEncrypt(Scan.multiPDFpath)
+            Scan.UpdateSuffix()
         End If
         Scan.multiPDFCombine = False
         Scan.thePdfCount = 0

@@ -21,6 +21,9 @@ Partial Public Class Scan
             gr_All.Dispose()
             bm_All = New Bitmap(Panel11.Width, Panel11.Height)
             gr_All = Graphics.FromImage(bm_All)
+            ' Mono's Graphics.FromHwnd keeps the size the panel had, so it is made again too.
+            grDest.Dispose()
+            grDest = Graphics.FromHwnd(Panel11.Handle)
         End If
 
         ' A negative start shifts the picture right inside the panel, so the draw begins at panel
@@ -245,10 +248,8 @@ Partial Public Class Scan
                 End If
             End If
             If startWiseShoot = True Then
-                ' ReDim takes an upper bound, so mainBuf gets ImgHeight * ImgWidth * 3 + 1
-                ' elements; for 1600 x 1200 that is 5,760,001. Without Preserve, the earlier
-                ' contents are dropped.
-                ReDim mainBuf(ImgHeight * ImgWidth * 3)
+                ' mainBuf already holds at least ImgWidth * ImgHeight * 3 bytes from the camera
+                ' open (sized for the largest capture), so it is not shrunk here.
                 getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
                 startWiseShoot = False
             End If

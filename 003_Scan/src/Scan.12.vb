@@ -422,8 +422,6 @@ Partial Public Class Scan
         mCaptureType = CaptureType.pIdCard
         OtherType_AutoCut = True
         OtherType_Capture = True
-        ' Each click counts one more shot, even when the dialog is already open.
-        takePhotoCount += 1
         If IdCardDlg.Visible = False Then
             IdCardDlg.Visible = True
             IdCardDlg.Top = Me.Top + Panel11.Top + 25

@@ -73,7 +73,8 @@ Partial Public Class Scan
             ' A single image is saved with only LZW compression and no SaveFlag, because there are
             ' no pages to append.
             If pathList.Count = 1 Then
-                Dim tmpImg As Bitmap = Image.FromFile(pathList(0))
+                ' 32-bit copies: libgdiplus cannot write an 8-bit indexed TIFF.
+                Dim tmpImg As Bitmap = New Bitmap(Image.FromFile(pathList(0)))
                 Dim myEncoderParameters As New EncoderParameters(1)
                 myEncoderParameters.Param(0) = New EncoderParameter(Encoder.Compression, EncoderValue.CompressionLZW)
                 tmpImg.Save(location, tiffCodecInfo, myEncoderParameters)
@@ -82,7 +83,7 @@ Partial Public Class Scan
                 myEncoderParameters.Param(0) = New EncoderParameter(Encoder.SaveFlag, EncoderValue.MultiFrame)
                 myEncoderParameters.Param(1) = New EncoderParameter(Encoder.Compression, EncoderValue.CompressionLZW)
 
-                Dim img1 As Bitmap = Image.FromFile(pathList(0))
+                Dim img1 As Bitmap = New Bitmap(Image.FromFile(pathList(0)))
 
                 img1.Save(location, tiffCodecInfo, myEncoderParameters)
 
@@ -421,7 +422,9 @@ Partial Public Class Scan
 
     '识别身份证之后，再键拍摄，识别窗体不关闭，先激活主窗体时拍照
     Private Sub Scan_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        ' F12 or Enter (13) takes a shot.
+        ' F12 or Enter (13) takes a shot. Mono: the Enter that ends a rename comes here too (its
+        ' label editor is a managed TextBox), and takes none.
+        If ListView1.LabelEdit Then Return
         If e.KeyValue = Keys.F12 Or e.KeyValue = 13 Then
             If JoinInMainCam = True Then
                 SuitableSize()

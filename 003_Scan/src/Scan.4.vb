@@ -234,7 +234,8 @@ Partial Public Class Scan
             CAM1_img = GetBmp
         End If
 
-        Dim docBMP As New System.Drawing.Bitmap(i_width, i_height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+        ' A plain bitmap: libgdiplus 6.1 aborts in RotateFlip (CheckDirection) on a drawn-on 24-bit one.
+        Dim docBMP As New System.Drawing.Bitmap(i_width, i_height)
         Dim gr As Graphics = Graphics.FromImage(docBMP)
         Dim rec As New Rectangle(i_minx, i_miny, i_width, i_height)
         gr.DrawImage(CAM1_img, 0, 0, rec, GraphicsUnit.Pixel)
@@ -306,8 +307,8 @@ Partial Public Class Scan
             End If
             multiPDFpPro(name, docBMP)
             ' When multi-page PDF mode is on and source images are not kept, the page goes only
-            ' into the PDF. This return skips UpdateSuffix, so the counter does not advance, and
-            ' it also skips the shutter sound.
+            ' into the PDF. This return skips UpdateSuffix (完成 in MultiPDFDlg advances the counter
+            ' when it finishes the file), and it also skips the shutter sound.
             If Not (Me.CheckBox保留素材.Checked) And multiPDFCombine Then
                 docBMP.Dispose()
                 CAM1_img.Dispose()

@@ -116,7 +116,8 @@ Partial Public Class Scan
                 ' nothing is written and the suffix is not advanced.
                 If (last_w > 100 And last_h > 100) Then
                     proc_sub_rect.Dispose()
-                    proc_sub_rect = New Bitmap(last_w, last_h, Imaging.PixelFormat.Format24bppRgb)
+                    ' A plain bitmap: libgdiplus 6.1 aborts in RotateFlip (CheckDirection) on a drawn-on 24-bit one.
+                    proc_sub_rect = New Bitmap(last_w, last_h)
                     Dim g3 = Graphics.FromImage(proc_sub_rect)
                     g3.DrawImage(proc_rotate_rect, 0, 0, New Rectangle(last_w_offset, last_h_offset, last_w, last_h), GraphicsUnit.Pixel)
                     g3.Dispose()
@@ -257,7 +258,8 @@ Partial Public Class Scan
 
                 If (last_w > 100 And last_h > 100) Then
                     proc_sub_rect.Dispose()
-                    proc_sub_rect = New Bitmap(last_w, last_h, Imaging.PixelFormat.Format24bppRgb)
+                    ' A plain bitmap: libgdiplus 6.1 aborts in RotateFlip (CheckDirection) on a drawn-on 24-bit one.
+                    proc_sub_rect = New Bitmap(last_w, last_h)
                     Dim g3 = Graphics.FromImage(proc_sub_rect)
                     g3.DrawImage(proc_rotate_rect, 0, 0, New Rectangle(last_w_offset, last_h_offset, last_w, last_h), GraphicsUnit.Pixel)
                     g3.Dispose()
@@ -513,6 +515,8 @@ Partial Public Class Scan
 
                     '***********************两张拼接的代码***************Begin*****************************
 
+                    ' A side counts only once a card was found and kept.
+                    takePhotoCount += 1
                     身份证合并拍照(proc_sub_rect)
 
 

@@ -354,7 +354,10 @@ Partial Public Class Scan
                 strFileName &= fileExtend
                 strFilePath = TextBox文件目录.Text & (IO.Path.DirectorySeparatorChar & strFileName)
                 Try
-                    CAM1_img.Save(strFilePath, System.Drawing.Imaging.ImageFormat.Tiff)
+                    ' A 32-bit copy: libgdiplus cannot write an 8-bit indexed (grey, black-and-white) TIFF.
+                    Dim tiffCopy As New Bitmap(CAM1_img)
+                    tiffCopy.Save(strFilePath, System.Drawing.Imaging.ImageFormat.Tiff)
+                    tiffCopy.Dispose()
                 Catch save_ex As Exception
                 End Try
             ElseIf ComboBox文件类型.SelectedIndex = 3 Then
@@ -477,7 +480,8 @@ Partial Public Class Scan
                 ' exceed 100.
                 If (last_w > 100 And last_h > 100) Then
                     bmp.Dispose()
-                    bmp = New Bitmap(last_w, last_h, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                    ' A plain bitmap: libgdiplus 6.1 aborts in RotateFlip (CheckDirection) on a drawn-on 24-bit one.
+                    bmp = New Bitmap(last_w, last_h)
                     Dim grTemp As Graphics = Graphics.FromImage(bmp)
                     grTemp.DrawImage(bmpTemp, 0, 0, New Rectangle(wcha, hcha, last_w, last_h), GraphicsUnit.Pixel)
                     grTemp.Dispose()

@@ -94,6 +94,8 @@ Partial Public Class Scan
             End If
             If shotCount >= TimingShot.AllCount Then
                 Me.Timer连拍.Enabled = False
+                TimingShot.Button开始.Enabled = True
+                TimingShot.Button停止.Enabled = False
             End If
         End If
 

@@ -148,7 +148,11 @@ Partial Public Class Scan
         For Each oItem As ListViewItem In ListView1.SelectedItems
             list.Add(oItem.Name)
 
-            ' The thumbnail is removed first, while oItem.Index still points at it.
+            ' The thumbnail is removed first, while oItem.Index still points at it; each later item
+            ' keeps its own thumbnail, now one place lower.
+            For Each later As ListViewItem In ListView1.Items
+                If later.ImageIndex > oItem.Index Then later.ImageIndex -= 1
+            Next
             ImageList1.Images.RemoveAt(oItem.Index)
             ListView1.Items.Remove(oItem)
             Try
@@ -220,11 +224,15 @@ Partial Public Class Scan
             ' no backslash, nIndex is -1 and the folder is empty.
             renameFolder = Microsoft.VisualBasic.Left(FileName, nIndex + 1)
         Next
+        ' Mono's ListView starts label edits on right-clicks and then throws in ItemsMouseDown, so
+        ' label editing is on only for this rename.
+        ListView1.LabelEdit = True
         ListView1.SelectedItems(0).BeginEdit()
 
     End Sub
 
     Private Sub ListView1_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.LabelEditEventArgs) Handles ListView1.AfterLabelEdit
+        ListView1.LabelEdit = False
         newFilenName = e.Label
         ' Label is Nothing when the edit was cancelled.
         If newFilenName Is Nothing Then
@@ -308,6 +316,8 @@ Partial Public Class Scan
         Next oItem
         PrintDialog1.Document = PrintDocument1
         If PrintDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            ' Mono: a print preview leaves its own controller on the document, which sends no job.
+            PrintDocument1.PrintController = New Printing.StandardPrintController
             PrintDocument1.Print()
         End If
 
@@ -319,6 +329,9 @@ Partial Public Class Scan
     ''' page. HasMorePages is never set, so each job is one page.
     ''' </summary>
     Public Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
+        ' Mono's print Graphics draws a picture one unit per point (1/72 inch) while this layout
+        ' is in hundredths of an inch, so the pictures are scaled to match (not in a preview).
+        If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso Not PrintDocument1.PrintController.IsPreview Then e.Graphics.ScaleTransform(0.72F, 0.72F)
         If isCopytoprint Then
             isCopytoprint = False
             Dim myString As String

@@ -823,7 +823,6 @@ Partial Class Scan
         Me.RadioButton缩放.AutoSize = True
         Me.RadioButton缩放.Location = New System.Drawing.Point(6, 20)
         Me.RadioButton缩放.Text = "缩放"
-        Me.RadioButton缩放.Checked = True
         Me.RadioButton缩放.Name = "RadioButton缩放"
         '
         'RadioButton1比1
@@ -831,6 +830,7 @@ Partial Class Scan
         Me.RadioButton1比1.AutoSize = True
         Me.RadioButton1比1.Location = New System.Drawing.Point(76, 20)
         Me.RadioButton1比1.Text = "1:1"
+        Me.RadioButton1比1.Checked = True
         Me.RadioButton1比1.Name = "RadioButton1比1"
         '
         'GroupBox5
@@ -956,7 +956,6 @@ Partial Class Scan
         Me.ListView1.Anchor = System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right
         Me.ListView1.Location = New System.Drawing.Point(0, 42)
         Me.ListView1.Size = New System.Drawing.Size(690, 214)
-        Me.ListView1.LabelEdit = True
         Me.ListView1.LargeImageList = Me.ImageList1
         Me.ListView1.ContextMenuStrip = Me.ContextMenuStrip1
         Me.ListView1.View = System.Windows.Forms.View.LargeIcon
@@ -1283,8 +1282,8 @@ Partial Class Scan
         Me.Controls.Add(Me.GroupBox9)
         Me.Controls.Add(Me.Panel6)
         Me.Controls.Add(Me.Panel8)
-        Me.Controls.Add(Me.Panel11)
         Me.Controls.Add(Me.Panel10)
+        Me.Controls.Add(Me.Panel11)
         Me.Controls.Add(Me.TabControl1)
         Me.KeyPreview = True
         Me.Name = "Scan"

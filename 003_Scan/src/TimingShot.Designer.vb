@@ -35,6 +35,7 @@ Partial Class TimingShot
         'Label1
         '
         Me.Label1.Name = "Label1"
+        Me.Label1.TabIndex = 0
         Me.Label1.AutoSize = True
         Me.Label1.Location = New System.Drawing.Point(20, 20)
         Me.Label1.Text = "间隔(秒):"
@@ -42,6 +43,7 @@ Partial Class TimingShot
         'NumericUpDown间隔
         '
         Me.NumericUpDown间隔.Name = "NumericUpDown间隔"
+        Me.NumericUpDown间隔.TabIndex = 1
         Me.NumericUpDown间隔.Location = New System.Drawing.Point(100, 16)
         Me.NumericUpDown间隔.Size = New System.Drawing.Size(120, 21)
         Me.NumericUpDown间隔.Minimum = 1
@@ -51,6 +53,7 @@ Partial Class TimingShot
         'Label2
         '
         Me.Label2.Name = "Label2"
+        Me.Label2.TabIndex = 2
         Me.Label2.AutoSize = True
         Me.Label2.Location = New System.Drawing.Point(20, 50)
         Me.Label2.Text = "拍摄张数:"
@@ -58,6 +61,7 @@ Partial Class TimingShot
         'NumericUpDown张数
         '
         Me.NumericUpDown张数.Name = "NumericUpDown张数"
+        Me.NumericUpDown张数.TabIndex = 3
         Me.NumericUpDown张数.Location = New System.Drawing.Point(100, 46)
         Me.NumericUpDown张数.Size = New System.Drawing.Size(120, 21)
         Me.NumericUpDown张数.Minimum = 1
@@ -67,6 +71,7 @@ Partial Class TimingShot
         'Label3
         '
         Me.Label3.Name = "Label3"
+        Me.Label3.TabIndex = 4
         Me.Label3.AutoSize = True
         Me.Label3.Location = New System.Drawing.Point(20, 80)
         Me.Label3.Text = "已拍张数:"
@@ -74,6 +79,7 @@ Partial Class TimingShot
         'Label4
         '
         Me.Label4.Name = "Label4"
+        Me.Label4.TabIndex = 5
         Me.Label4.AutoSize = True
         Me.Label4.Location = New System.Drawing.Point(100, 80)
         Me.Label4.Text = "0"
@@ -82,6 +88,7 @@ Partial Class TimingShot
         'Button开始
         '
         Me.Button开始.Name = "Button开始"
+        Me.Button开始.TabIndex = 6
         Me.Button开始.Location = New System.Drawing.Point(40, 110)
         Me.Button开始.Size = New System.Drawing.Size(75, 23)
         Me.Button开始.Text = "开始"
@@ -89,6 +96,7 @@ Partial Class TimingShot
         'Button停止
         '
         Me.Button停止.Name = "Button停止"
+        Me.Button停止.TabIndex = 7
         Me.Button停止.Location = New System.Drawing.Point(140, 110)
         Me.Button停止.Size = New System.Drawing.Size(75, 23)
         Me.Button停止.Text = "停止"
@@ -107,7 +115,7 @@ Partial Class TimingShot
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.NumericUpDown间隔)
         Me.Controls.Add(Me.Label1)
-        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen

@@ -44,6 +44,7 @@ Partial Class WaterMark
         'Label1
         '
         Me.Label1.Name = "Label1"
+        Me.Label1.TabIndex = 0
         Me.Label1.AutoSize = True
         Me.Label1.Location = New System.Drawing.Point(16, 18)
         Me.Label1.Text = "水印内容:"
@@ -51,12 +52,14 @@ Partial Class WaterMark
         'TextBox内容
         '
         Me.TextBox内容.Name = "TextBox内容"
+        Me.TextBox内容.TabIndex = 1
         Me.TextBox内容.Location = New System.Drawing.Point(90, 14)
         Me.TextBox内容.Size = New System.Drawing.Size(190, 21)
         '
         'Label2
         '
         Me.Label2.Name = "Label2"
+        Me.Label2.TabIndex = 2
         Me.Label2.AutoSize = True
         Me.Label2.Location = New System.Drawing.Point(16, 48)
         Me.Label2.Text = "字体:"
@@ -65,6 +68,7 @@ Partial Class WaterMark
         '
         Me.ComboBox字体.Items.AddRange(New Object() {"宋体", "黑体", "幼圆", "楷体", "新宋体"})
         Me.ComboBox字体.Name = "ComboBox字体"
+        Me.ComboBox字体.TabIndex = 3
         Me.ComboBox字体.Location = New System.Drawing.Point(90, 44)
         Me.ComboBox字体.Size = New System.Drawing.Size(190, 20)
         Me.ComboBox字体.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
@@ -72,6 +76,7 @@ Partial Class WaterMark
         'Label3
         '
         Me.Label3.Name = "Label3"
+        Me.Label3.TabIndex = 4
         Me.Label3.AutoSize = True
         Me.Label3.Location = New System.Drawing.Point(16, 78)
         Me.Label3.Text = "颜色:"
@@ -80,6 +85,7 @@ Partial Class WaterMark
         '
         Me.ComboBox颜色.Items.AddRange(New Object() {"白", "黑", "红", "蓝", "绿", "黄"})
         Me.ComboBox颜色.Name = "ComboBox颜色"
+        Me.ComboBox颜色.TabIndex = 5
         Me.ComboBox颜色.Location = New System.Drawing.Point(90, 74)
         Me.ComboBox颜色.Size = New System.Drawing.Size(190, 20)
         Me.ComboBox颜色.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
@@ -87,6 +93,7 @@ Partial Class WaterMark
         'Label4
         '
         Me.Label4.Name = "Label4"
+        Me.Label4.TabIndex = 6
         Me.Label4.AutoSize = True
         Me.Label4.Location = New System.Drawing.Point(16, 108)
         Me.Label4.Text = "透明度:"
@@ -94,6 +101,7 @@ Partial Class WaterMark
         'NumericUpDown透明度
         '
         Me.NumericUpDown透明度.Name = "NumericUpDown透明度"
+        Me.NumericUpDown透明度.TabIndex = 7
         Me.NumericUpDown透明度.Location = New System.Drawing.Point(90, 104)
         Me.NumericUpDown透明度.Size = New System.Drawing.Size(190, 21)
         Me.NumericUpDown透明度.Maximum = 255
@@ -101,6 +109,7 @@ Partial Class WaterMark
         'Label5
         '
         Me.Label5.Name = "Label5"
+        Me.Label5.TabIndex = 8
         Me.Label5.AutoSize = True
         Me.Label5.Location = New System.Drawing.Point(16, 138)
         Me.Label5.Text = "字号:"
@@ -108,6 +117,7 @@ Partial Class WaterMark
         'NumericUpDown字号
         '
         Me.NumericUpDown字号.Name = "NumericUpDown字号"
+        Me.NumericUpDown字号.TabIndex = 9
         Me.NumericUpDown字号.Location = New System.Drawing.Point(90, 134)
         Me.NumericUpDown字号.Size = New System.Drawing.Size(190, 21)
         Me.NumericUpDown字号.Minimum = 1
@@ -117,6 +127,7 @@ Partial Class WaterMark
         'Label6
         '
         Me.Label6.Name = "Label6"
+        Me.Label6.TabIndex = 10
         Me.Label6.AutoSize = True
         Me.Label6.Location = New System.Drawing.Point(16, 168)
         Me.Label6.Text = "水平偏移(%):"
@@ -124,12 +135,14 @@ Partial Class WaterMark
         'NumericUpDownX
         '
         Me.NumericUpDownX.Name = "NumericUpDownX"
+        Me.NumericUpDownX.TabIndex = 11
         Me.NumericUpDownX.Location = New System.Drawing.Point(110, 164)
         Me.NumericUpDownX.Size = New System.Drawing.Size(170, 21)
         '
         'Label7
         '
         Me.Label7.Name = "Label7"
+        Me.Label7.TabIndex = 12
         Me.Label7.AutoSize = True
         Me.Label7.Location = New System.Drawing.Point(16, 198)
         Me.Label7.Text = "垂直偏移(%):"
@@ -137,12 +150,14 @@ Partial Class WaterMark
         'NumericUpDownY
         '
         Me.NumericUpDownY.Name = "NumericUpDownY"
+        Me.NumericUpDownY.TabIndex = 13
         Me.NumericUpDownY.Location = New System.Drawing.Point(110, 194)
         Me.NumericUpDownY.Size = New System.Drawing.Size(170, 21)
         '
         'CheckBox时间
         '
         Me.CheckBox时间.Name = "CheckBox时间"
+        Me.CheckBox时间.TabIndex = 14
         Me.CheckBox时间.AutoSize = True
         Me.CheckBox时间.Location = New System.Drawing.Point(16, 228)
         Me.CheckBox时间.Text = "添加时间"
@@ -150,6 +165,7 @@ Partial Class WaterMark
         'Button确定
         '
         Me.Button确定.Name = "Button确定"
+        Me.Button确定.TabIndex = 15
         Me.Button确定.Location = New System.Drawing.Point(120, 260)
         Me.Button确定.Size = New System.Drawing.Size(75, 23)
         Me.Button确定.Text = "确定"
@@ -157,6 +173,7 @@ Partial Class WaterMark
         'Button取消
         '
         Me.Button取消.Name = "Button取消"
+        Me.Button取消.TabIndex = 16
         Me.Button取消.Location = New System.Drawing.Point(205, 260)
         Me.Button取消.Size = New System.Drawing.Size(75, 23)
         Me.Button取消.Text = "取消"

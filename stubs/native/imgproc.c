@@ -338,8 +338,23 @@ int biankuang(const unsigned char *buf, int w, int h, int average, int differenc
 /* ---- codes ---- */
 
 /* Decodes the first symbol zbar finds in the frame; writes nothing when there is none. */
+/* zbar's UTF-8 handed back as GB18030, the code page the program reads results in. */
+static void to_gb18030(const char *utf8, char *out, size_t size)
+{
+    char *in = (char *)utf8, *o = out;
+    size_t in_left = strlen(utf8), out_left = size - 1;
+    iconv_t cd = iconv_open("GB18030", "UTF-8");
+    if (cd == (iconv_t)-1 || iconv(cd, &in, &in_left, &o, &out_left) == (size_t)-1)
+        snprintf(out, size, "%s", utf8);
+    else
+        *o = 0;
+    if (cd != (iconv_t)-1)
+        iconv_close(cd);
+}
+
 static int read_code(const unsigned char *frame, int w, int h, char *result, int size, int with_type)
 {
+    char text[2048];
     zbar_image_scanner_t *scanner = zbar_image_scanner_create();
     zbar_image_t *image = zbar_image_create();
     unsigned char *grey = malloc((size_t)w * h);
@@ -354,9 +369,10 @@ static int read_code(const unsigned char *frame, int w, int h, char *result, int
     zbar_image_set_data(image, grey, (unsigned long)w * h, zbar_image_free_data);
     if (zbar_scan_image(scanner, image) > 0 && (symbol = zbar_image_first_symbol(image)) != NULL) {
         if (with_type)
-            snprintf(result, size, "%s:%s", zbar_symbol_get_data(symbol), zbar_get_symbol_name(zbar_symbol_get_type(symbol)));
+            snprintf(text, size, "%s:%s", zbar_symbol_get_data(symbol), zbar_get_symbol_name(zbar_symbol_get_type(symbol)));
         else
-            snprintf(result, size, "%s", zbar_symbol_get_data(symbol));
+            snprintf(text, size, "%s", zbar_symbol_get_data(symbol));
+        to_gb18030(text, result, size);
         found = 1;
     }
     zbar_image_destroy(image);

@@ -58,18 +58,34 @@ Public Class CaptureModeTests
         Next
     End Sub
 
-    ' S7: two ID-card shots give one JPEG of both sides, shown in IdCardDlg, and printed once.
+    ' S7: a shot with no card in view counts no side; then two shots give one JPEG of both sides,
+    ' shown in IdCardDlg, and printed once.
     <Fact>
     Public Sub IdCardSidesAreStackedAndPrinted()
+        CameraSees(Sub(g)
+                       g.Clear(Color.FromArgb(110, 110, 110))
+                       g.FillRectangle(Brushes.White, 800, 600, 4, 4)
+                   End Sub)
         StartScan()
         NewSaveFolder()
+        scan.Bt_IDCard.PerformClick()
+        Assert.True(WaitFor(Function() Not CBool(Field("OtherType_Capture")) AndAlso Not CBool(Field("isGetBmp"))))
+        Using card As New Bitmap(1600, 1200)
+            Using g = Graphics.FromImage(card)
+                g.Clear(Color.FromArgb(110, 110, 110))
+                g.FillRectangle(Brushes.White, 500, 300, 600, 400)
+            End Using
+            card.Save(Environment.GetEnvironmentVariable("CAMAPI_IMAGE"), Imaging.ImageFormat.Bmp)
+        End Using
+        WaitFor(Function() False, 1000)
         scan.isPrintIdCardImage = True
         Dim printed = PrintedFiles()
-        Dim card = Shots(scan.Bt_IDCard, 2)
+        Dim both = Shots(scan.Bt_IDCard, 2)
+        Assert.Equal(0, CInt(Field("takePhotoCount")))
         Assert.True(Global.Scan.My.MyProject.Forms.IdCardDlg.PictureBox1.BackgroundImage IsNot Nothing)
-        Using both = Image.FromFile(card)
-            Assert.Equal(Imaging.ImageFormat.Jpeg.Guid, both.RawFormat.Guid)
-            Assert.InRange(both.Height, 1700, 1900)
+        Using sides = Image.FromFile(both)
+            Assert.Equal(Imaging.ImageFormat.Jpeg.Guid, sides.RawFormat.Guid)
+            Assert.InRange(sides.Height, 780, 800)
         End Using
         Assert.True(WaitFor(Function() PrintedFiles() = printed + 1, 120000), "nothing printed")
         scan.isPrintIdCardImage = False
@@ -129,7 +145,7 @@ Public Class CaptureModeTests
     ' S11: with QR on, the qr window shows the code's text and the desktop file gains it.
     <Fact>
     Public Sub QrCodeIsShownAndKept()
-        Using code = ToolImage("qrencode", "-s 8 Hello-QR-123")
+        Using code = ToolImage("qrencode", "-s 8 你好，二维码")
             CameraSees(Sub(g) g.DrawImage(code, 600, 400))
         End Using
         Dim results = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), "二维码识别结果.txt")
@@ -139,8 +155,8 @@ Public Class CaptureModeTests
         NewSaveFolder()
         scan.CheckBoxQR.Checked = True
         Shots(scan.Button主头拍照, 1)
-        Assert.Equal("Hello-QR-123", Global.Scan.My.MyProject.Forms.qr.TextBox1.Text)
-        Assert.Contains("Hello-QR-123", File.ReadAllText(results))
+        Assert.Equal("你好，二维码", Global.Scan.My.MyProject.Forms.qr.TextBox1.Text)
+        Assert.Contains("你好，二维码", File.ReadAllText(results))
         scan.CheckBoxQR.Checked = False
         Using blank As New Bitmap(64, 64)
             Assert.Equal("", scan.GetQRString(blank))
@@ -168,6 +184,41 @@ Public Class CaptureModeTests
             Assert.Equal(New Size(1600, 2000), page.Size)
         End Using
         scan.CheckBoxDir.Checked = False
+    End Sub
+
+    ' S8 and S12: document mode turns an upside-down page upright: its lines, at the top of the
+    ' page, end up in the top half.
+    <Fact>
+    Public Sub DocumentModeTurnsAnUpsideDownPage()
+        CameraSees(Sub(g)
+                       g.TranslateTransform(1300, 1100)
+                       g.RotateTransform(180)
+                       Using font As New Font("DejaVu Sans", 24)
+                           For line = 0 To 9
+                               g.DrawString("The quick brown fox jumps over the lazy dog " & line, font, Brushes.Black, 40, 40 + line * 45)
+                           Next
+                       End Using
+                   End Sub)
+        StartScan()
+        NewSaveFolder()
+        Using page As New Bitmap(Shots(scan.Bt_Document, 1))
+            Dim dark = Function(top As Integer) Enumerable.Range(0, page.Height \ 8).Sum(Function(y) Enumerable.Range(0, page.Width \ 4).Count(Function(x) page.GetPixel(x * 4, top + y * 4).R < 100))
+            Assert.True(dark(0) > 2 * dark(page.Height \ 2), "the lines are not at the top")
+        End Using
+    End Sub
+
+    ' S9: each finished multi-page PDF advances the counter, so two of them and a single PDF give
+    ' three files.
+    <Fact>
+    Public Sub EachMultiPagePdfGetsItsOwnFile()
+        StartScan()
+        Dim folder = NewSaveFolder()
+        For i = 1 To 2
+            Shots(scan.Bt_MultiPDF, 1)
+            Global.Scan.My.MyProject.Forms.MultiPDFDlg.Button完成.PerformClick()
+        Next
+        Shots(scan.Bt_SinglePDF, 1)
+        Assert.Equal(3, Directory.GetFiles(folder, "*.pdf").Length)
     End Sub
 
     ' S13: the watermark set in the WaterMark window is drawn in its colour at the place its

@@ -52,7 +52,22 @@ Public Class ContinuousTests
         Assert.True(scan.Button主头拍照.Enabled)
     End Sub
 
-    ' S15: timed shooting of 3 saves 3 photos and stops its timer.
+    ' S14 then S2: the frame smart shooting keeps leaves the photo buffer its size, so a photo at
+    ' the largest resolution follows.
+    <Fact>
+    Public Sub PhotoAfterSmartShootingFrame()
+        StartScan()
+        NewSaveFolder()
+        SetField("startWiseShoot", True)
+        Assert.True(WaitFor(Function() Not CBool(Field("startWiseShoot"))))
+        Using photo = Image.FromFile(TakePhoto())
+            Assert.Equal(New Size(2000, 1600), photo.Size)
+        End Using
+        GC.Collect()
+        Assert.Equal(New Size(2000, 1600), Image.FromFile(TakePhoto()).Size)
+    End Sub
+
+    ' S15: timed shooting of 3 saves 3 photos and stops its timer; a second run of 2 follows.
     <Fact>
     Public Sub TimedShootingTakesTheCount()
         StartScan()
@@ -66,6 +81,9 @@ Public Class ContinuousTests
         Assert.True(WaitFor(Function() Not scan.Timer连拍.Enabled, 15000))
         Assert.True(WaitFor(Function() Saved(folder) = 3))
         Assert.Equal("3", timing.Label4.Text)
+        timing.NumericUpDown张数.Value = 2
+        timing.Button开始.PerformClick()
+        Assert.True(WaitFor(Function() Saved(folder) = 5, 15000))
         timing.Close()
         Assert.True(scan.Button主头拍照.Enabled)
     End Sub
@@ -88,6 +106,7 @@ Public Class ContinuousTests
         scan.ComboBox文件类型.SelectedIndex = 0
         scan.CheckBox打开副摄像头.Checked = True
         Assert.True(scan.Panel10.Visible)
+        Assert.True(scan.Controls.GetChildIndex(scan.Panel10) < scan.Controls.GetChildIndex(scan.Panel11), "the preview hides the second picture")
         Assert.Equal("640*480", scan.ComboBox副头分辨率.SelectedItem)
         Assert.True(WaitFor(Function() Field("S_bm") IsNot Nothing))
         Using photo = Image.FromFile(TakePhoto(scan.Button副头拍照))

@@ -74,6 +74,19 @@ Public Class ListTests
         Assert.Equal(1, scan.ImageList1.Images.Count)
     End Sub
 
+    ' S20: after a delete each remaining photo keeps its own thumbnail.
+    <Fact>
+    Public Sub DeleteKeepsEachThumbnail()
+        StartScan()
+        NewSaveFolder()
+        For i = 1 To 4
+            TakePhoto()
+        Next
+        SelectItems(1)
+        scan.删除ToolStripMenuItem.PerformClick()
+        Assert.Equal({0, 1, 2}, scan.ListView1.Items.Cast(Of ListViewItem)().Select(Function(item) item.ImageIndex))
+    End Sub
+
     ' Pictures to load, export and print: two BMPs, a PNG and a GIF.
     Private Function Pictures(ByVal folder As String) As String()
         Dim files = {"a.bmp", "b.bmp", "c.png", "d.gif"}.Select(Function(n) Path.Combine(folder, n)).ToArray()
@@ -164,7 +177,8 @@ Public Class PrintPageTests
     Inherits ScanHost
 
     ' PrintDocument1_PrintPage: "fit" scales a large picture to the page (turned to the page's
-    ' orientation), "1:1" prints it at its size in inches from its DPI, centred.
+    ' orientation), "1:1" prints it at its size in inches from its DPI, centred. Mono's print
+    ' Graphics draws a picture one unit per point, so there the sheet is the page in points.
     <Theory>
     <InlineData(2, False)>
     <InlineData(3, True)>
@@ -185,7 +199,8 @@ Public Class PrintPageTests
         ' Mono leaves the printable area empty; the program then lays out on the whole paper.
         Dim area = If(settings.PrintableArea.Width = 0, New SizeF(settings.PaperSize.Width, settings.PaperSize.Height), settings.PrintableArea.Size)
         Dim page = If(landscape, New Size(CInt(area.Height), CInt(area.Width)), New Size(CInt(area.Width), CInt(area.Height)))
-        Using sheet As New Bitmap(page.Width, page.Height)
+        Dim unit = If(Type.GetType("Mono.Runtime") IsNot Nothing, 0.72, 1.0)
+        Using sheet As New Bitmap(CInt(page.Width * unit), CInt(page.Height * unit))
             Using g = Graphics.FromImage(sheet)
                 g.Clear(Color.White)
                 scan.PrintDocument1_PrintPage(Nothing, New Printing.PrintPageEventArgs(g, Rectangle.Empty, New Rectangle(Point.Empty, page), settings))
@@ -199,9 +214,9 @@ Public Class PrintPageTests
                 expected = New Size(3000 * 100 / dpi, 2000 * 100 / dpi)
             End If
             Dim drawn = RedArea(sheet)
-            Assert.InRange(drawn.Width, Math.Min(expected.Width, page.Width) - 2, Math.Min(expected.Width, page.Width) + 2)
-            Assert.InRange(drawn.Height, Math.Min(expected.Height, page.Height) - 2, Math.Min(expected.Height, page.Height) + 2)
-            Assert.InRange(drawn.Left + drawn.Width \ 2, page.Width \ 2 - 2, page.Width \ 2 + 2)
+            Assert.InRange(drawn.Width, Math.Min(expected.Width, page.Width) * unit - 2, Math.Min(expected.Width, page.Width) * unit + 2)
+            Assert.InRange(drawn.Height, Math.Min(expected.Height, page.Height) * unit - 2, Math.Min(expected.Height, page.Height) * unit + 2)
+            Assert.InRange(drawn.Left + drawn.Width \ 2, sheet.Width \ 2 - 2, sheet.Width \ 2 + 2)
         End Using
         scan.PrintDialog1.PrinterSettings.DefaultPageSettings.Landscape = False
     End Sub

@@ -29,6 +29,30 @@ Public Class PhotoTests
         scan.CheckBoxSound.Checked = False
     End Sub
 
+    ' S2 and S21: a grey TIFF photo and the TIFF export of an 8-bit picture open and show the
+    ' picture (libgdiplus cannot write an 8-bit indexed TIFF).
+    <Fact>
+    Public Sub EightBitPicturesGiveReadableTiffs()
+        StartScan()
+        Dim folder = NewSaveFolder()
+        scan.ComboBox文件类型.SelectedIndex = 0
+        scan.ComboBox颜色格式.SelectedIndex = 1
+        Dim greyBmp = TakePhoto()
+        scan.ComboBox文件类型.SelectedIndex = 2
+        Dim greyTif = TakePhoto()
+        Dim export = Path.Combine(folder, "export.tiff")
+        Assert.True(scan.SaveMultipage(New List(Of String) From {greyBmp}, export))
+        scan.ComboBox文件类型.SelectedIndex = 0
+        scan.ComboBox颜色格式.SelectedIndex = 0
+        Using original As New Bitmap(greyBmp), photo As New Bitmap(greyTif), exported As New Bitmap(export)
+            Assert.Equal(original.Size, photo.Size)
+            Assert.Equal(original.Size, exported.Size)
+            Dim centre = original.GetPixel(1000, 800).R
+            Assert.InRange(CInt(photo.GetPixel(1000, 800).R), centre - 20, centre + 20)
+            Assert.Equal(original.GetPixel(1000, 800).ToArgb(), exported.GetPixel(1000, 800).ToArgb())
+        End Using
+    End Sub
+
     ' S2: grey gives an 8-bit grey image, black-and-white only 0 and 255, and background removal
     ' turns the page's background white.
     <Fact>
