@@ -330,8 +330,9 @@ Partial Public Class Scan
     ''' </summary>
     Public Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
         ' Mono's print Graphics draws a picture one unit per point (1/72 inch) while this layout
-        ' is in hundredths of an inch, so the pictures are scaled to match (not in a preview).
-        If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso Not PrintDocument1.PrintController.IsPreview Then e.Graphics.ScaleTransform(0.72F, 0.72F)
+        ' is in hundredths of an inch, so the pictures are scaled to match (not in a preview). The
+        ' scale is set, not added: a preview adds this handler again for the same page.
+        If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso Not PrintDocument1.PrintController.IsPreview Then e.Graphics.Transform = New Drawing2D.Matrix(0.72F, 0, 0, 0.72F, 0, 0)
         If isCopytoprint Then
             isCopytoprint = False
             Dim myString As String
