@@ -163,19 +163,24 @@ Public Class CaptureModeTests
         End Using
     End Sub
 
+    ' Lines of text turned by angle about (x, y): a turned page as the camera sees it.
+    Private Shared Function TurnedText(ByVal x As Integer, ByVal y As Integer, ByVal angle As Integer, ByVal size As Integer, ByVal lines As Integer, ByVal left As Integer, ByVal spacing As Integer) As Action(Of Graphics)
+        Return Sub(g)
+                   g.TranslateTransform(x, y)
+                   g.RotateTransform(angle)
+                   Using font As New Font("DejaVu Sans", size)
+                       For line = 0 To lines - 1
+                           g.DrawString("The quick brown fox jumps over the lazy dog " & line, font, Brushes.Black, left, 40 + line * spacing)
+                       Next
+                   End Using
+               End Sub
+    End Function
+
     ' S12: with the direction check on, a page turned 90 degrees is saved upright (the page fills
     ' the view: Tesseract's orientation detection gives up on a page surrounded by dark desk).
     <Fact>
     Public Sub TurnedPageIsSavedUpright()
-        CameraSees(Sub(g)
-                       g.TranslateTransform(1300, 100)
-                       g.RotateTransform(90)
-                       Using font As New Font("DejaVu Sans", 30)
-                           For line = 0 To 14
-                               g.DrawString("The quick brown fox jumps over the lazy dog " & line, font, Brushes.Black, 30, 40 + line * 60)
-                           Next
-                       End Using
-                   End Sub, 255)
+        CameraSees(TurnedText(1300, 100, 90, 30, 15, 30, 60), 255)
         StartScan()
         NewSaveFolder()
         scan.ComboBox文件类型.SelectedIndex = 0
@@ -190,15 +195,7 @@ Public Class CaptureModeTests
     ' page, end up in the top half.
     <Fact>
     Public Sub DocumentModeTurnsAnUpsideDownPage()
-        CameraSees(Sub(g)
-                       g.TranslateTransform(1300, 1100)
-                       g.RotateTransform(180)
-                       Using font As New Font("DejaVu Sans", 24)
-                           For line = 0 To 9
-                               g.DrawString("The quick brown fox jumps over the lazy dog " & line, font, Brushes.Black, 40, 40 + line * 45)
-                           Next
-                       End Using
-                   End Sub)
+        CameraSees(TurnedText(1300, 1100, 180, 24, 10, 40, 45))
         StartScan()
         NewSaveFolder()
         Using page As New Bitmap(Shots(scan.Bt_Document, 1))
