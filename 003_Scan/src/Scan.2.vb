@@ -204,25 +204,26 @@ Partial Public Class Scan
         Dim count As Integer = 0
 
         For Each proc As System.Diagnostics.Process In System.Diagnostics.Process.GetProcesses() '获取所有进程
-            ' Under Mono the name is read after the list is made (then kept) and throws for a
-            ' process that has ended meanwhile: such a process is skipped.
+            ' Under Mono the name is read after the list is made and throws for a process that has
+            ' ended meanwhile: such a process is skipped.
+            Dim procName As String
             Try
-                If proc.ProcessName Is Nothing Then Continue For
+                procName = proc.ProcessName
             Catch ex As InvalidOperationException
                 Continue For
             End Try
-            If proc.ProcessName = "SyvolioScan_Window_2010" Then
+            If procName = "SyvolioScan_Window_2010" Then
                 count = count + 1
             End If
 
-            If proc.ProcessName = "SyvolioView_2012" Then
+            If procName = "SyvolioView_2012" Then
                 ' CloseMainWindow only asks the other program to close its main window and does
                 ' not force it to exit.
                 proc.CloseMainWindow()
 
             End If
 
-            If proc.ProcessName = "SyvolioShow" Then
+            If procName = "SyvolioShow" Then
                 proc.CloseMainWindow()
 
             End If

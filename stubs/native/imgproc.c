@@ -142,14 +142,28 @@ int DelBackColor2(unsigned char *buf, int w, int h)
     return 0;
 }
 
+/* n bytes of in from one code page to another into out (NUL-terminated); where iconv cannot,
+   in is copied as it is. */
+static void recode(const char *to, const char *from, const char *in, size_t n, char *out, size_t size)
+{
+    char *i = (char *)in, *o = out;
+    size_t out_left = size - 1;
+    iconv_t cd = iconv_open(to, from);
+    if (cd == (iconv_t)-1 || iconv(cd, &i, &n, &o, &out_left) == (size_t)-1)
+        snprintf(out, size, "%s", in);
+    else
+        *o = 0;
+    if (cd != (iconv_t)-1)
+        iconv_close(cd);
+}
+
 /* A path handed over as GB2312 bytes with no terminator: up to the first NUL or the end of the
    first image or PDF extension, converted to UTF-8 with "\" read as "/". */
 static void path_from_bytes(const char *bytes, char *out, size_t size)
 {
     static const char *ext[] = { ".pdf", ".jpg", ".bmp", ".png", ".tif", ".gif" };
-    char raw[4096], *in = raw, *o = out;
-    size_t n = 0, in_left, out_left = size - 1;
-    iconv_t cd;
+    char raw[4096], *o;
+    size_t n = 0;
     while (n < sizeof raw - 1 && bytes[n]) {
         int e, hit = 0;
         raw[n] = bytes[n];
@@ -160,14 +174,7 @@ static void path_from_bytes(const char *bytes, char *out, size_t size)
             break;
     }
     raw[n] = 0;
-    in_left = n;
-    cd = iconv_open("UTF-8", "GB2312");
-    if (cd == (iconv_t)-1 || iconv(cd, &in, &in_left, &o, &out_left) == (size_t)-1)
-        snprintf(out, size, "%s", raw);
-    else
-        *o = 0;
-    if (cd != (iconv_t)-1)
-        iconv_close(cd);
+    recode("UTF-8", "GB2312", raw, n, out, size);
     for (o = out; *o; o++)
         if (*o == '\\')
             *o = '/';
@@ -337,21 +344,8 @@ int biankuang(const unsigned char *buf, int w, int h, int average, int differenc
 
 /* ---- codes ---- */
 
-/* Decodes the first symbol zbar finds in the frame; writes nothing when there is none. */
-/* zbar's UTF-8 handed back as GB18030, the code page the program reads results in. */
-static void to_gb18030(const char *utf8, char *out, size_t size)
-{
-    char *in = (char *)utf8, *o = out;
-    size_t in_left = strlen(utf8), out_left = size - 1;
-    iconv_t cd = iconv_open("GB18030", "UTF-8");
-    if (cd == (iconv_t)-1 || iconv(cd, &in, &in_left, &o, &out_left) == (size_t)-1)
-        snprintf(out, size, "%s", utf8);
-    else
-        *o = 0;
-    if (cd != (iconv_t)-1)
-        iconv_close(cd);
-}
-
+/* Decodes the first symbol zbar finds in the frame; writes nothing when there is none. zbar's
+   UTF-8 is handed back as GB18030, the code page the program reads results in. */
 static int read_code(const unsigned char *frame, int w, int h, char *result, int size, int with_type)
 {
     char text[2048];
@@ -372,7 +366,7 @@ static int read_code(const unsigned char *frame, int w, int h, char *result, int
             snprintf(text, size, "%s:%s", zbar_symbol_get_data(symbol), zbar_get_symbol_name(zbar_symbol_get_type(symbol)));
         else
             snprintf(text, size, "%s", zbar_symbol_get_data(symbol));
-        to_gb18030(text, result, size);
+        recode("GB18030", "UTF-8", text, strlen(text), result, size);
         found = 1;
     }
     zbar_image_destroy(image);

@@ -70,13 +70,10 @@ Public Class CaptureModeTests
         NewSaveFolder()
         scan.Bt_IDCard.PerformClick()
         Assert.True(WaitFor(Function() Not CBool(Field("OtherType_Capture")) AndAlso Not CBool(Field("isGetBmp"))))
-        Using card As New Bitmap(1600, 1200)
-            Using g = Graphics.FromImage(card)
-                g.Clear(Color.FromArgb(110, 110, 110))
-                g.FillRectangle(Brushes.White, 500, 300, 600, 400)
-            End Using
-            card.Save(Environment.GetEnvironmentVariable("CAMAPI_IMAGE"), Imaging.ImageFormat.Bmp)
-        End Using
+        CameraSees(Sub(g)
+                       g.Clear(Color.FromArgb(110, 110, 110))
+                       g.FillRectangle(Brushes.White, 500, 300, 600, 400)
+                   End Sub)
         WaitFor(Function() False, 1000)
         scan.isPrintIdCardImage = True
         Dim printed = PrintedFiles()

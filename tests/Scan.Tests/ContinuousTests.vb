@@ -34,14 +34,10 @@ Public Class ContinuousTests
         Assert.Equal(1, Saved(folder))
         Assert.Equal("1", wise.Label2.Text)
         wise.Button暂停.PerformClick()
-        Dim view = Environment.GetEnvironmentVariable("CAMAPI_IMAGE")
-        Using other As New Bitmap(1600, 1200)
-            Using g = Graphics.FromImage(other)
-                g.Clear(Color.FromArgb(110, 110, 110))
-                g.FillRectangle(Brushes.White, 100, 50, 700, 1100)
-            End Using
-            other.Save(view, Imaging.ImageFormat.Bmp)
-        End Using
+        CameraSees(Sub(g)
+                       g.Clear(Color.FromArgb(110, 110, 110))
+                       g.FillRectangle(Brushes.White, 100, 50, 700, 1100)
+                   End Sub)
         WaitFor(Function() False, 4000)
         Assert.Equal(1, Saved(folder))
         wise.Button暂停.PerformClick()

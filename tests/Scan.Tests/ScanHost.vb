@@ -129,10 +129,10 @@ Public MustInherit Class ScanHost
 
     ''' <summary>
     ''' Makes the virtual camera see a white page on the desk (grey, or the given colour) with the
-    ''' given drawing on it.
+    ''' given drawing on it. A view already set is drawn anew: a running camera reads it again.
     ''' </summary>
     Protected Shared Sub CameraSees(ByVal draw As Action(Of Graphics), Optional ByVal desk As Integer = 110)
-        Dim view = Path.Combine(Path.GetTempPath(), "view-" & Guid.NewGuid().ToString("N") & ".bmp")
+        Dim view = If(Environment.GetEnvironmentVariable("CAMAPI_IMAGE"), Path.Combine(Path.GetTempPath(), "view-" & Guid.NewGuid().ToString("N") & ".bmp"))
         Using bmp As New Bitmap(1600, 1200, Imaging.PixelFormat.Format24bppRgb)
             Using g = Graphics.FromImage(bmp)
                 g.Clear(Color.FromArgb(desk, desk, desk))
