@@ -473,6 +473,9 @@ Partial Public Class Scan
         ScanFormHeight = Me.Height
 
         FormBorderStyle = Windows.Forms.FormBorderStyle.None
+        ' Mono resizes its window only when a bound changes value, and the border change alone
+        ' leaves the window at its old client size: the height is changed once before it is set.
+        Me.Height = Screen.PrimaryScreen.Bounds.Height - 1
         Me.Height = (Screen.PrimaryScreen.Bounds.Height)
         Width = Screen.PrimaryScreen.Bounds.Width
         ' The form is set to Normal so that the explicit size and position below take effect.
@@ -502,6 +505,8 @@ Partial Public Class Scan
         Me.Top = ScanFormTop
         Me.Left = ScanFormLeft
         Me.Width = ScanFormWidth
+        ' As on entering fullscreen, Mono resizes the window with its border only for a changed height.
+        Me.Height = ScanFormHeight - 1
         Me.Height = ScanFormHeight
 
 
@@ -512,6 +517,9 @@ Partial Public Class Scan
 
 
         Panel8.SendToBack()
+        ' The toolbar stays at the screen's bottom, which Mono's thinner frame leaves inside the
+        ' window: it is hidden until Timer1 shows it again in fullscreen.
+        Panel8.Visible = False
         Panel11.Top = 5
         Panel11.Left = 175
 

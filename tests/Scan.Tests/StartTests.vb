@@ -86,19 +86,40 @@ Public Class StartTests
         scan.ToolStripButton左旋.PerformClick()
     End Sub
 
-    ' S4: fullscreen hides the side panels; leaving it restores the window's bounds.
+    Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
+    Declare Function XQueryTree Lib "libX11.so.6" (ByVal display As IntPtr, ByVal window As IntPtr, ByRef root As IntPtr, ByRef parent As IntPtr, ByRef children As IntPtr, ByRef count As Integer) As Integer
+    Declare Function XGetWindowAttributes Lib "libX11.so.6" (ByVal display As IntPtr, ByVal window As IntPtr, ByVal attributes() As Integer) As Integer
+
+    ''' <summary>
+    ''' The size of Scan's top-level X window (Mono's own bounds only repeat what was assigned).
+    ''' </summary>
+    Private Function WindowSize() As Size
+        Dim display = XOpenDisplay(IntPtr.Zero)
+        Dim root, parent, children As IntPtr, count As Integer
+        XQueryTree(display, scan.Handle, root, parent, children, count)
+        Dim attributes(40) As Integer
+        XGetWindowAttributes(display, parent, attributes)
+        Return New Size(attributes(2), attributes(3))
+    End Function
+
+    ' S4: fullscreen hides the side panels and its window covers the screen; leaving it restores
+    ' the window's bounds and size, and the fullscreen toolbar is not left showing.
     <Fact>
     Public Sub FullscreenAndBack()
         StartScan()
         Dim bounds = scan.Bounds
+        Dim windowed = WindowSize()
         scan.ToolStripButton全屏.PerformClick()
         Assert.False(scan.TabControl1.Visible)
         Assert.False(scan.Panel6.Visible)
         Assert.Equal(Screen.PrimaryScreen.Bounds.Width, scan.Panel11.Width)
+        Assert.True(WaitFor(Function() WindowSize() = Screen.PrimaryScreen.Bounds.Size, 2000), "fullscreen window " & WindowSize().ToString())
         scan.ToolStripButton退出全屏.PerformClick()
         Assert.True(scan.TabControl1.Visible)
         Assert.Equal(bounds, scan.Bounds)
         Assert.Equal(scan.Panel6.Top - 5, scan.Panel11.Height)
+        Assert.True(WaitFor(Function() WindowSize() = windowed, 2000), "window " & WindowSize().ToString())
+        Assert.False(scan.Panel8.Visible)
     End Sub
 
     ' S17: another resolution or another camera reopens the main camera on it.
