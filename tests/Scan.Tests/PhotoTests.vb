@@ -110,6 +110,42 @@ Public Class PhotoTests
         scan.TextBox命名.Text = "IMG"
     End Sub
 
+    ' S2: a typed name that FindChar flags is refused with a message and asked for again; at each
+    ' showing, and back from the message, the focus is in the text box with the name selected.
+    <Fact>
+    Public Sub TypedNameIsCheckedAndAskedAgain()
+        StartScan()
+        Dim folder = NewSaveFolder()
+        scan.ComboBox文件类型.SelectedIndex = 0
+        scan.RadioButton4.Checked = True
+        Dim answers As New Queue(Of String)({"first", "x/y", "good"})
+        Dim message As String = Nothing
+        Dim focused As New List(Of Boolean)
+        Dim answer As New Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    Dim box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name.Contains("MessageBox"))
+                                    Dim dialog = Global.Scan.My.MyProject.Forms.InputFileName
+                                    If box IsNot Nothing Then
+                                        message = box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box)
+                                        box.Close()
+                                    ElseIf dialog.Visible AndAlso answers.Count > 0 Then
+                                        focused.Add(dialog.TextBox1.Focused AndAlso dialog.TextBox1.SelectionLength = dialog.TextBox1.Text.Length)
+                                        dialog.TextBox1.Text = answers.Dequeue()
+                                        ' Pressed after this tick: its message box is closed by a later tick.
+                                        dialog.BeginInvoke(New Action(AddressOf dialog.Button确定.PerformClick))
+                                    End If
+                                End Sub
+        answer.Start()
+        Assert.Equal("first.bmp", Path.GetFileName(TakePhoto()))
+        Assert.Equal("good.bmp", Path.GetFileName(TakePhoto()))
+        answer.Stop()
+        Assert.Contains("\ / : * ? "" < > | ! &", message)
+        Assert.Equal({"first.bmp", "good.bmp"}, Directory.GetFiles(folder).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray())
+        Assert.Equal(2, scan.ListView1.Items.Count)
+        Assert.Equal({True, True, True}, focused.ToArray())
+        scan.RadioButton1.Checked = True
+    End Sub
+
     ' Enter and F12 take a photo like the button.
     <Fact>
     Public Sub EnterAndF12TakeAPhoto()
