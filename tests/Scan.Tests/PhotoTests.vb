@@ -126,7 +126,7 @@ Public Class PhotoTests
                                     Dim box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name.Contains("MessageBox"))
                                     Dim dialog = Global.Scan.My.MyProject.Forms.InputFileName
                                     If box IsNot Nothing Then
-                                        message = box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box)
+                                        message = MessageText(box)
                                         box.Close()
                                     ElseIf dialog.Visible AndAlso answers.Count > 0 Then
                                         focused.Add(dialog.TextBox1.Focused AndAlso dialog.TextBox1.SelectionLength = dialog.TextBox1.Text.Length)

@@ -227,6 +227,13 @@ Public MustInherit Class ScanHost
         Return Function() closed
     End Function
 
+    ''' <summary>
+    ''' The text of a message box (Mono's draws its text itself and keeps it in this field).
+    ''' </summary>
+    Protected Shared Function MessageText(ByVal box As Form) As String
+        Return box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box)
+    End Function
+
     Protected Shared Function IniValue(ByVal key As String) As String
         For Each line In File.ReadAllLines(IniFile)
             If line.StartsWith(key & "=") Then Return line.Substring(key.Length + 1)

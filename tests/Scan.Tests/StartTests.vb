@@ -39,8 +39,7 @@ Public Class StartTests
         AddHandler closer.Tick, Sub()
                                     For Each box As Form In Application.OpenForms.Cast(Of Form).ToList()
                                         If box IsNot scan Then
-                                            ' Mono's message box draws its text itself and keeps it in this field.
-                                            message = box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box)
+                                            message = MessageText(box)
                                             box.Close()
                                         End If
                                     Next
@@ -90,11 +89,12 @@ Public Class StartTests
     Declare Function XQueryTree Lib "libX11.so.6" (ByVal display As IntPtr, ByVal window As IntPtr, ByRef root As IntPtr, ByRef parent As IntPtr, ByRef children As IntPtr, ByRef count As Integer) As Integer
     Declare Function XGetWindowAttributes Lib "libX11.so.6" (ByVal display As IntPtr, ByVal window As IntPtr, ByVal attributes() As Integer) As Integer
 
+    Private Shared ReadOnly display As IntPtr = XOpenDisplay(IntPtr.Zero)
+
     ''' <summary>
     ''' The size of Scan's top-level X window (Mono's own bounds only repeat what was assigned).
     ''' </summary>
     Private Function WindowSize() As Size
-        Dim display = XOpenDisplay(IntPtr.Zero)
         Dim root, parent, children As IntPtr, count As Integer
         XQueryTree(display, scan.Handle, root, parent, children, count)
         Dim attributes(40) As Integer
