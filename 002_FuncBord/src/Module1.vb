@@ -5,20 +5,20 @@ Module Module1
         ByVal lpSubKey As String, _
         ByVal ulOptions As Long, _
         ByVal samDesired As Long, _
-        ByVal phkResult As Long) As Long
+        ByRef phkResult As Long) As Long
 
     Private Declare Function RegQueryValueEx Lib "advapi32.dll" Alias "RegQueryValueExA" _
         (ByVal hKey As Long, _
         ByVal lpValueName As String, _
         ByVal lpReserved As Long, _
-        ByVal lpType As Long, _
+        ByRef lpType As Integer, _
         ByVal lpData As String, _
-        ByVal lpcbData As Long) As Long
+        ByRef lpcbData As Integer) As Long
 
     Private Declare Function RegCloseKey Lib "advapi32.dll" (ByVal hKey As Long) As Long
 
     Private Const REG_SZ As Long = 1
-    Private Const KEY_ALL_ACCESS = &H3F
+    Private Const KEY_READ = &H20019
     Private Const HKEY_LOCAL_MACHINE = &H80000002
 
     Public Function GetWordPath() As String
@@ -65,7 +65,7 @@ Module Module1
     Private Function GetOfficeAppPath(ByVal ProgID As String) As String
 
         Dim h_Key As Long
-        Dim strSizeValue As Long
+        Dim strSizeValue As Integer
         Dim lResult As Long
         Dim strStringValue As String
         Dim strStringValue1 As String
@@ -74,7 +74,7 @@ Module Module1
 
         regKey = "Software\Classes\" & ProgID & "\CLSID"
 
-        lResult = RegOpenKeyEx(HKEY_LOCAL_MACHINE, regKey, 0, KEY_ALL_ACCESS, h_Key)
+        lResult = RegOpenKeyEx(HKEY_LOCAL_MACHINE, regKey, 0, KEY_READ, h_Key)
 
         If lResult = 0 Then
             ' The first query passes an empty buffer so the needed size comes back before the
@@ -83,19 +83,19 @@ Module Module1
             strStringValue = Space(strSizeValue)
             lResult = RegQueryValueEx(h_Key, "", 0, REG_SZ, strStringValue, strSizeValue)
             ' The reported size counts the terminating null, so one character is dropped.
-            strStringValue = [Left](strStringValue, strSizeValue - 1)
+            If lResult = 0 And strSizeValue > 0 Then strStringValue = [Left](strStringValue, strSizeValue - 1)
             Call RegCloseKey(h_Key)
         End If
 
         regSubKey = "Software\Classes\CLSID\" & strStringValue & "\LocalServer32"
 
-        lResult = RegOpenKeyEx(HKEY_LOCAL_MACHINE, regSubKey, 0, KEY_ALL_ACCESS, h_Key)
+        lResult = RegOpenKeyEx(HKEY_LOCAL_MACHINE, regSubKey, 0, KEY_READ, h_Key)
 
         If lResult = 0 Then
             lResult = RegQueryValueEx(h_Key, "", 0, REG_SZ, "", strSizeValue)
             strStringValue1 = Space(strSizeValue)
             lResult = RegQueryValueEx(h_Key, "", 0, REG_SZ, strStringValue1, strSizeValue)
-            strStringValue1 = [Left](strStringValue1, strSizeValue - 1)
+            If lResult = 0 And strSizeValue > 0 Then strStringValue1 = [Left](strStringValue1, strSizeValue - 1)
             Call RegCloseKey(h_Key)
         End If
 

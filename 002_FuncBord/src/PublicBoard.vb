@@ -115,6 +115,8 @@ Public Class PublicBoard
         Me.StartPosition = FormStartPosition.Manual
         Me.Top = Screen.PrimaryScreen.WorkingArea.Height - Me.Height
         Me.Left = Screen.PrimaryScreen.WorkingArea.Width - Me.Width
+        readXMl("path.xml")
+        ReadRegistry2(folder)
         For Each pa As Process In Process.GetProcessesByName("Scan")
             ' ProcessName has no ".exe" extension.
             If pa.ProcessName = "Scan" Then
@@ -126,8 +128,6 @@ Public Class PublicBoard
         If System.IO.File.Exists(exepath) Then
             System.Diagnostics.Process.Start(exepath)
         End If
-        readXMl("path.xml")
-        ReadRegistry2(folder)
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click

@@ -62,6 +62,8 @@ Partial Public Class Scan
             ' buffer as it is after that call.
             If (Config.是否纠偏 Or OtherType_AutoCut) Then jiupian(xxptr, 图片宽度, 图片高度)
 
+            ' The previous frame's bitmap is released before the next replaces it.
+            If bm IsNot Nothing Then bm.Dispose()
             If (RoateCount = 0) Or (RoateCount = 2) Then
                 ' This Bitmap uses the frame memory in place without copying, so it is valid only
                 ' while xxptr's buffer is. The stride is width * 3 with no row padding, so rows
@@ -291,6 +293,7 @@ Partial Public Class Scan
                     Next kk
                     gr.Dispose()
                 End Using
+                mypen.Dispose()
                 gr_All.DrawImage(bm_缓存, 0, 0)
             End If
 
@@ -307,6 +310,8 @@ Partial Public Class Scan
             Dim b As New SolidBrush(Color.Red)
             Dim p As New PointF(Panel11.Width / 2, Panel11.Height / 2)
             gr_All.DrawString(临时文字, f, b, p)
+            f.Dispose()
+            b.Dispose()
         End If
 
         Try
@@ -318,12 +323,7 @@ Partial Public Class Scan
             BitBlt(hdcDest, 0, 0, Me.Width, Me.Height, hdcSrc, 0, 0, &HCC0020)
 
         Catch ex As Exception
-
-            SelectObject(hdcSrc, hOldObject)
-            DeleteObject(hBitmap)
-            grDest.ReleaseHdc(hdcDest)
-            grSrc.ReleaseHdc(hdcSrc)  ' 释放 hdcSrc
-
+            ' The handles are released once, below, on both paths.
         End Try
 
         ' The original object must be selected back into hdcSrc before DeleteObject, because a

@@ -65,6 +65,7 @@ Partial Public Class Scan
             If imgptrrr <> Nothing Then
                 ' This bitmap wraps the camera memory rather than owning pixels. The stride
                 ' assumes rows of width*3 bytes with no padding.
+                If S_bm IsNot Nothing Then S_bm.Dispose()
                 S_bm = CopyBitmap24(mySecCam.width, mySecCam.height, mySecCam.width * 3, Imaging.PixelFormat.Format24bppRgb, imgptrrr)
                 If isJoinTakePhoto Then
                     getbuf(secBuf, imgptrrr, mySecCam.width, mySecCam.height)
@@ -112,7 +113,9 @@ Partial Public Class Scan
                 End If
             End If
 
-            Panel10.CreateGraphics.DrawImage(S_bm, 0, 0, Panel10.Width, Panel10.Height)
+            Using panelGraphics As Graphics = Panel10.CreateGraphics
+                panelGraphics.DrawImage(S_bm, 0, 0, Panel10.Width, Panel10.Height)
+            End Using
 
         End If
         goflag2 = True
@@ -306,11 +309,12 @@ Partial Public Class Scan
             ' Printing is refused to anyone who opens the file with the user password.
             documentencryption.setCanPrint(False)
             document.setEncryptionDictionary(documentencryption)
-            ' The first argument is the owner password and the second is the user password typed
-            ' in the dialog.
-            document.encrypt("master", InputPassword.PasswordStr)
+            ' The first argument is the owner password, new and random for each file so that no
+            ' one can lift the restrictions, and the second is the user password typed in the dialog.
+            document.encrypt(Guid.NewGuid().ToString("N"), InputPassword.PasswordStr)
             ' The encrypted document replaces the file at the same path.
             document.save(path)
+            document.close()
 
 
         End If
@@ -354,12 +358,15 @@ Partial Public Class Scan
                     If extention = "jpg" Or extention = "bmp" Or extention = "png" Or extention = "tif" _
                         Or extention = "tiff" Or extention = "gif" Then
                         file = New FileStream(Files(i), FileMode.Open, FileAccess.Read)
-                        ' The stream is closed once the thumbnail exists, so the original file is
-                        ' not left open.
-                        OriginalImage = Image.FromStream(file, False)
-                        thumbnailImage = GenThumbnail(OriginalImage)
-                        file.Flush()
-                        file.Close()
+                        ' The stream is closed once the thumbnail exists, or the file fails to
+                        ' decode, so the original file is not left open.
+                        Try
+                            OriginalImage = Image.FromStream(file, False)
+                            thumbnailImage = GenThumbnail(OriginalImage)
+                            OriginalImage.Dispose()
+                        Finally
+                            file.Close()
+                        End Try
                         ' The image index equals the item count before Add, which keeps ImageList1
                         ' and ListView1 in step. The item text holds the short name and the item
                         ' Name holds the full path.

@@ -13,11 +13,10 @@ Partial Public Class Scan
 
         pdfPathList.Clear()
         For Each Myitem In ListView1.SelectedItems
-            ' The type is taken from the last three characters of the item text. For example,
-            ' "a.tiff" gives "iff" and "a.jpeg" gives "peg", so both are skipped.
-            ext = Strings.Right(Myitem.Text, 3)
+            ' The type is taken from the extension of the item text, so "a.tiff" and "a.jpeg" count.
+            ext = IO.Path.GetExtension(Myitem.Text).TrimStart("."c)
             ext = ext.ToLower
-            If ext = "bmp" Or ext = "jpg" Or ext = "png" Or ext = "tif" Then
+            If ext = "bmp" Or ext = "jpg" Or ext = "jpeg" Or ext = "png" Or ext = "tif" Or ext = "tiff" Then
                 ' Item Name holds the file path. Text is only used for the extension test.
                 pdfPathList.Add(Myitem.Name)
             End If
@@ -42,10 +41,10 @@ Partial Public Class Scan
 
         Dim ext As String = ""
         For Each Myitem In ListView1.SelectedItems
-            ext = Strings.Right(Myitem.Text, 3)
+            ext = IO.Path.GetExtension(Myitem.Text).TrimStart("."c)
             ext = ext.ToLower
             ' GIF is accepted for TIFF export, unlike the PDF list.
-            If ext = "bmp" Or ext = "jpg" Or ext = "png" Or ext = "tif" Or ext = "gif" Then
+            If ext = "bmp" Or ext = "jpg" Or ext = "jpeg" Or ext = "png" Or ext = "tif" Or ext = "tiff" Or ext = "gif" Then
                 tifPathList.Add(Myitem.Name)
             End If
         Next
@@ -55,8 +54,11 @@ Partial Public Class Scan
             ' second target the same file.
             Dim downFileName As String = Format(Now(), "yyyyMMddHHmmss")
             path = path & downFileName & ".tiff"
-            SaveMultipage(tifPathList, path)
-            ShellExecute(0, Nothing, path, Nothing, Nothing, 4)
+            If SaveMultipage(tifPathList, path) Then
+                ShellExecute(0, Nothing, path, Nothing, Nothing, 4)
+            Else
+                MsgBox("导出TIF失败")
+            End If
         Else
             MsgBox("没有选择图片")
         End If
@@ -66,24 +68,24 @@ Partial Public Class Scan
     '合并多页tif图像
     Function SaveMultipage(ByVal pathList As List(Of String), ByVal location As String) As Boolean
         Dim frameNumber As Integer = 0
-        ' Any exception, including an unreadable image, ends in Return False with nothing
-        ' reported.
+        ' Any exception, including an unreadable image, ends in Return False; the caller reports it.
         Try
             Dim tiffCodecInfo As ImageCodecInfo = getCodecForstring()
             ' A single image is saved with only LZW compression and no SaveFlag, because there are
             ' no pages to append.
             If pathList.Count = 1 Then
                 ' 32-bit copies: libgdiplus cannot write an 8-bit indexed TIFF.
-                Dim tmpImg As Bitmap = New Bitmap(Image.FromFile(pathList(0)))
-                Dim myEncoderParameters As New EncoderParameters(1)
-                myEncoderParameters.Param(0) = New EncoderParameter(Encoder.Compression, EncoderValue.CompressionLZW)
-                tmpImg.Save(location, tiffCodecInfo, myEncoderParameters)
+                Using srcImg As Image = Image.FromFile(pathList(0)), tmpImg As Bitmap = New Bitmap(srcImg)
+                    Dim myEncoderParameters As New EncoderParameters(1)
+                    myEncoderParameters.Param(0) = New EncoderParameter(Encoder.Compression, EncoderValue.CompressionLZW)
+                    tmpImg.Save(location, tiffCodecInfo, myEncoderParameters)
+                End Using
             ElseIf pathList.Count > 1 Then
                 Dim myEncoderParameters As New EncoderParameters(2)
                 myEncoderParameters.Param(0) = New EncoderParameter(Encoder.SaveFlag, EncoderValue.MultiFrame)
                 myEncoderParameters.Param(1) = New EncoderParameter(Encoder.Compression, EncoderValue.CompressionLZW)
 
-                Dim img1 As Bitmap = New Bitmap(Image.FromFile(pathList(0)))
+                Using srcImg As Image = Image.FromFile(pathList(0)), img1 As Bitmap = New Bitmap(srcImg)
 
                 img1.Save(location, tiffCodecInfo, myEncoderParameters)
 
@@ -92,13 +94,15 @@ Partial Public Class Scan
                 For frameNumber = 1 To pathList.Count - 1 Step 1
                     myEncoderParameters.Param(0) = New EncoderParameter(Encoder.SaveFlag, EncoderValue.MultiFrame)
                     myEncoderParameters.Param(1) = New EncoderParameter(Encoder.SaveFlag, EncoderValue.FrameDimensionPage)
-                    Dim nextpage As Bitmap = Image.FromFile(pathList(frameNumber))
-                    img1.SaveAdd(CType(nextpage, Image), myEncoderParameters)
+                    Using nextpage As Bitmap = Image.FromFile(pathList(frameNumber))
+                        img1.SaveAdd(CType(nextpage, Image), myEncoderParameters)
+                    End Using
                 Next
                 ' The Flush call writes the finished multipage file. Without it, the pages
                 ' appended above are not completed into the file.
                 myEncoderParameters.Param(0) = New EncoderParameter(Encoder.SaveFlag, EncoderValue.Flush)
                 img1.SaveAdd(myEncoderParameters)
+                End Using
             End If
             Return True
         Catch ex As Exception
@@ -229,11 +233,11 @@ Partial Public Class Scan
             End If
         Next
 
-        ' When more than one process has this name, the first match in enumeration order is
-        ' killed. That need not be a different instance from this one.
+        ' When more than one process has this name, the first one other than this instance is
+        ' killed.
         If count > 1 Then
             For Each proce As System.Diagnostics.Process In System.Diagnostics.Process.GetProcessesByName("SyvolioScan_Window_2010") '获取所有进程
-                If proce.ProcessName = "SyvolioScan_Window_2010" Then
+                If proce.ProcessName = "SyvolioScan_Window_2010" AndAlso proce.Id <> Process.GetCurrentProcess().Id Then
                     proce.Kill()
                     Exit For
                 End If
@@ -314,9 +318,9 @@ Partial Public Class Scan
     End Sub
 
     Private Sub Scan_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-        Dim tempwheel As Integer
-        ' Delta is 120 per wheel notch. With 3 scroll lines, 120*3/150 = 2.4 becomes 2, so a
-        ' positive result zooms out and any other result zooms in.
+        Dim tempwheel As Double
+        ' Delta is 120 per wheel notch. With 3 scroll lines, 120*3/150 = 2.4; a positive result
+        ' zooms out and any other result zooms in. It is not rounded, so a small delta keeps its sign.
         tempwheel = e.Delta * SystemInformation.MouseWheelScrollLines / 150
         If tempwheel > 0 Then
             If JoinInMainCam = False Then
@@ -629,8 +633,8 @@ Partial Public Class Scan
         mImgWidth = GetCamPixWidths(myMainCam.id, j)
         mImgHeight = GetCamPixHeights(myMainCam.id, j)
 
-        ' Only the width array is checked for Nothing.
-        If mImgWidth Is Nothing Then
+        ' Only the width array is checked for Nothing or no entries.
+        If mImgWidth Is Nothing OrElse mImgWidth.Length = 0 Then
             Return
         End If
 
@@ -716,6 +720,7 @@ Partial Public Class Scan
             Dim ps As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(System.Runtime.InteropServices.Marshal.SizeOf(Config))
             System.Runtime.InteropServices.Marshal.StructureToPtr(Config, ps, False)
             ConfigTwo = System.Runtime.InteropServices.Marshal.PtrToStructure(ps, GetType(configObject))
+            System.Runtime.InteropServices.Marshal.DestroyStructure(ps, GetType(configObject))
             System.Runtime.InteropServices.Marshal.FreeHGlobal(ps)
 
         Else
@@ -818,7 +823,6 @@ Partial Public Class Scan
                 Config.亮度值 = 亮度默认值
             End If
 
-            Config.亮度值 = 亮度默认值
             CAM_ProSetA(0, Config.亮度值, 2)
 
             TrackBar亮度.Value = Config.亮度值
@@ -835,7 +839,7 @@ Partial Public Class Scan
                 TrackBar曝光.Minimum = 曝光最小值
                 TrackBar曝光.Maximum = 曝光最大值
 
-                Config.曝光值 = min_tmp + 2
+                Config.曝光值 = 曝光最小值 + 2
                 If Config.曝光值 < 曝光最小值 Or Config.曝光值 > 曝光最大值 Then
                     Config.曝光值 = 曝光默认值
 
@@ -872,8 +876,6 @@ Partial Public Class Scan
             CheckBox自动曝光.Checked = True
 
         End If
-
-        CheckBox自动曝光.Checked = True
     End Sub
 
     '初始化各种配置

@@ -121,6 +121,7 @@ Partial Public Class Scan
                 MyReg.SetValue("savepath", TextBox文件目录.Text)
             End If
         End If
+        MyReg.Close()
         Return True
     End Function
     Function WriteRegistry() As Boolean
@@ -133,6 +134,7 @@ Partial Public Class Scan
         MyReg = SubRegistryKey.OpenSubKey("ljbpathconfig", True)
         ' This expects the ljbpathconfig key created by ReadRegistry2 to already exist.
         MyReg.SetValue("savepath", TextBox文件目录.Text)
+        MyReg.Close()
         Return True
     End Function
     Private Sub ToolStripButton裁剪_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton裁剪.Click
@@ -213,6 +215,7 @@ Partial Public Class Scan
             Dim bm As New System.Drawing.Bitmap(图片宽度, 图片高度, 图片宽度, System.Drawing.Imaging.PixelFormat.Format8bppIndexed, CType(getptr(mainBuf), System.IntPtr))
             bm.Palette = GetPalette()
             CAM1_img = CType(bm.Clone(), Bitmap)
+            bm.Dispose()
         ElseIf ComboBox颜色格式.SelectedIndex = 2 Then
             toGray8Bit(mainBuf, 图片宽度, 图片高度)
             Dim thre As Integer = otsu(mainBuf, 图片宽度, 图片高度, 0, 0, 图片宽度, 图片高度)
@@ -220,6 +223,7 @@ Partial Public Class Scan
             Dim bm As New System.Drawing.Bitmap(图片宽度, 图片高度, 图片宽度, System.Drawing.Imaging.PixelFormat.Format8bppIndexed, CType(getptr(mainBuf), System.IntPtr))
             bm.Palette = GetPalette()
             CAM1_img = CType(bm.Clone(), Bitmap)
+            bm.Dispose()
         ElseIf Config.isDelBackCol = True Then
             DelBackColor2(mainBuf, 图片宽度, 图片高度)
             ' This bitmap wraps mainBuf directly with a stride of 3 bytes per pixel, so mainBuf
@@ -269,15 +273,14 @@ Partial Public Class Scan
             ElseIf Config.命名方式 = 3 Then
 
                 ' The first shot of a barcode uses it as is. Repeats of the same code get _1, _2
-                ' and so on. A new code restarts the count.
+                ' and so on. Each code keeps its own count.
                 name = BarCodeStr
                 If name <> "" Then
-                    If name <> BarString Then
-                        BarString = name
-                        BarCount = 0
+                    If Not BarCounts.ContainsKey(name) Then
+                        BarCounts(name) = 0
                     Else
-                        BarCount = BarCount + 1
-                        namenum = CStr(BarCount)
+                        BarCounts(name) += 1
+                        namenum = CStr(BarCounts(name))
                         name = name & "_" & namenum
                     End If
                 Else
@@ -583,6 +586,8 @@ Partial Public Class Scan
         Dim pfPoint As New PointF(CSng(MultiPDFDlg.PictureBox1.Width / 2 - 32), CSng(MultiPDFDlg.PictureBox1.Height / 2)) '创建PointF对象
         gr2.DrawString(CStr(thePdfCount), fnFont, fbSolidBrush, pfPoint)
         gr2.Dispose()
+        fnFont.Dispose()
+        fbSolidBrush.Dispose()
         MultiPDFDlg.PictureBox1.BackgroundImage = backGroupBmp
     End Sub
     ''' <summary>
@@ -593,10 +598,8 @@ Partial Public Class Scan
         If Config.isDelBackCol Then
             Dim newPtr As Byte() = System.Text.Encoding.GetEncoding("gb2312").GetBytes(path)
             DelBackColor(newPtr)
-            Dim fi As New FileStream(path, FileMode.Open, FileAccess.Read)
-            tbmp = CType(Bitmap.FromStream(fi, False), Bitmap)
-            fi.Flush()
-            fi.Close()
+            ' The file is read whole into a memory stream, which the bitmap keeps for as long as it lives.
+            tbmp = CType(Bitmap.FromStream(New MemoryStream(File.ReadAllBytes(path)), False), Bitmap)
         End If
         Return tbmp
     End Function

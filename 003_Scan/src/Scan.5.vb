@@ -21,10 +21,9 @@ Partial Public Class Scan
     Private last_w As Integer
     Private last_h As Integer
     ''' <summary>
-    ''' BarString is the last barcode used as a name, and BarCount counts its repeats.
+    ''' BarCounts holds each barcode used as a name and the count of its repeats.
     ''' </summary>
-    Private BarString As String
-    Private BarCount As Integer
+    Private BarCounts As New Dictionary(Of String, Integer)
     Dim h_dpi As Integer
     Dim BarCodeStr As String
     Public Config As configObject
@@ -178,9 +177,6 @@ Partial Public Class Scan
                         Me.ListView1.Items(Me.ListView1.Items.Count - 1).EnsureVisible()  '使ensure滚轮自动滚到当前项
                     Catch ex As Exception
                     End Try
-                    CAM1_img.Dispose()
-                    proc_sub_rect.Dispose()
-                    proc_rotate_rect.Dispose()
                     ' The suffix advances only after a page has been written, so the next capture
                     ' gets a new name.
                     UpdateSuffix()
@@ -198,12 +194,15 @@ Partial Public Class Scan
 
 
                 End If
+                proc_sub_rect.Dispose()
+                proc_rotate_rect.Dispose()
             End If
             ' &H27 is 39, so this clears pVal(0) to pVal(39), and pVal must have at least 40
             ' elements.
             For i = 0 To &H27
                 pVal(i) = 0
             Next i
+            CAM1_img.Dispose()
         End If
     End Sub
 
@@ -277,24 +276,21 @@ Partial Public Class Scan
                     ' result is replaced below when a barcode repeats.
                     filename = BarCodeStr
 
-                    ' A repeat of the last barcode gets _1, _2 and so on, and a new barcode
-                    ' restarts at 0 with no suffix. Captures reading ABC, ABC, XYZ, ABC give ABC,
-                    ' ABC_1, XYZ, ABC.
+                    ' A repeat of a barcode gets _1, _2 and so on, and a new barcode has no
+                    ' suffix. Captures reading ABC, ABC, XYZ, ABC give ABC, ABC_1, XYZ, ABC_2.
                     If filename <> "" Then
-                        If filename <> BarString Then
-                            BarString = filename
-                            BarCount = 0
+                        If Not BarCounts.ContainsKey(filename) Then
+                            BarCounts(filename) = 0
                         Else
-                            BarCount = BarCount + 1
-                            saveFilename = BarCount
+                            BarCounts(filename) += 1
+                            saveFilename = BarCounts(filename)
                             filename = filename & "_" & saveFilename
                         End If
                     Else
-                        ' An empty read leaves BarString as it was. ABC, then no barcode, then ABC
-                        ' gives ABC, a timestamp, then ABC_1. Timestamps have one-second
-                        ' resolution, so two unreadable captures in the same second get the same
-                        ' name.
-                        filename = Format(Now, "yyyyMMddHHmmss")
+                        ' An empty read leaves the counts as they were. ABC, then no barcode, then ABC
+                        ' gives ABC, a timestamp, then ABC_1. The timestamp has milliseconds, so two
+                        ' unreadable captures in the same second get names of their own.
+                        filename = Format(Now, "yyyyMMddHHmmssfff")
                     End If
                     ' Whenever FindChar reports a match, the barcode text is dropped and the
                     ' timestamp is used instead.
@@ -332,10 +328,10 @@ Partial Public Class Scan
                     Catch ex As Exception
                     End Try
 
-                    proc_sub_rect.Dispose()
-                    proc_rotate_rect.Dispose()
                     UpdateSuffix()
                 End If
+                proc_sub_rect.Dispose()
+                proc_rotate_rect.Dispose()
             End If
             For i = 0 To &H27
                 pVal(i) = 0
@@ -441,13 +437,12 @@ Partial Public Class Scan
                         Me.ListView1.Items(Me.ListView1.Items.Count - 1).EnsureVisible()  '使ensure滚轮自动滚到当前项
                     Catch ex As Exception
                     End Try
-                    proc_sub_rect.Dispose()
-                    proc_rotate_rect.Dispose()
                     UpdateSuffix()
 
 
                 End If
-
+                proc_sub_rect.Dispose()
+                proc_rotate_rect.Dispose()
             End If
 
 
@@ -522,15 +517,14 @@ Partial Public Class Scan
 
                     '*************************************End***********************************************
 
-                    CAM1_img.Dispose()
-                    proc_sub_rect.Dispose()
-                    proc_rotate_rect.Dispose()
                 End If
-
+                proc_sub_rect.Dispose()
+                proc_rotate_rect.Dispose()
             End If
             For i = 0 To &H27
                 pVal(i) = 0
             Next i
+            CAM1_img.Dispose()
         End If
     End Sub
 
@@ -627,18 +621,17 @@ Partial Public Class Scan
                         Me.ListView1.Items(Me.ListView1.Items.Count - 1).EnsureVisible()  '使ensure滚轮自动滚到当前项
                     Catch ex As Exception
                     End Try
-                    CAM1_img.Dispose()
-                    proc_sub_rect.Dispose()
-                    proc_rotate_rect.Dispose()
                     UpdateSuffix()
                 End If
-
+                proc_sub_rect.Dispose()
+                proc_rotate_rect.Dispose()
             End If
 
 
             For i = 0 To &H27
                 pVal(i) = 0
             Next i
+            CAM1_img.Dispose()
         End If
 
     End Sub

@@ -55,6 +55,7 @@ Partial Public Class Scan
                 End If
                 bmp_tmp.Palette = GetPalette()
                 CAM1_img = CType(bmp_tmp.Clone(), Bitmap)
+                bmp_tmp.Dispose()
                 If GetBmp IsNot Nothing Then
                     GetBmp.Dispose()
                 End If
@@ -112,6 +113,7 @@ Partial Public Class Scan
                 bmp_tmp.Palette = GetPalette()
                 If (bmp_tmp IsNot Nothing) Then
                     CAM1_img = CType(bmp_tmp.Clone(), Bitmap)
+                    bmp_tmp.Dispose()
                 End If
                 If GetBmp IsNot Nothing Then
                     GetBmp.Dispose()
@@ -183,8 +185,8 @@ Partial Public Class Scan
                     g.DrawImage(CAM1_img, 0, 0)
                     Dim width As Integer
                     Dim height As Integer
-                    ' A negative start means the preview is shifted out of the panel. Its
-                    ' magnitude is added back so the second picture lands where it appears on
+                    ' A negative start means the preview begins that far inside the panel. Its
+                    ' magnitude is taken off so the second picture lands where it appears on
                     ' screen.
                     If (图片起始X < 0) Then
                         width = 0 - 图片起始X
@@ -252,15 +254,14 @@ Partial Public Class Scan
                 strFileName = Format(Now, "yyyyMMddHHmmss")
             ElseIf Config.命名方式 = 3 Then
                 ' A repeated barcode gets a counter: shots of A, A, A, B give A, A_1, A_2, B. An
-                ' empty barcode falls back to the timestamp without changing BarString.
+                ' empty barcode falls back to the timestamp without changing the counts.
                 strFileName = BarCodeStr
                 If strFileName <> "" Then
-                    If strFileName <> (BarString) Then
-                        BarString = strFileName
-                        BarCount = 0
+                    If Not BarCounts.ContainsKey(strFileName) Then
+                        BarCounts(strFileName) = 0
                     Else
-                        BarCount += 1
-                        suffix = CStr(BarCount)
+                        BarCounts(strFileName) += 1
+                        suffix = CStr(BarCounts(strFileName))
                         strFileName = strFileName + "_" + suffix
                     End If
                 Else
@@ -383,6 +384,12 @@ Partial Public Class Scan
                 Catch save_ex As Exception
                 End Try
             End If
+            ' A file that was not written is reported, and neither listed nor counted.
+            If Not IO.File.Exists(strFilePath) Then
+                MsgBox("保存失败：" & strFilePath)
+                CAM1_img.Dispose()
+                Return
+            End If
             If (CheckBoxQR.Checked) Then
                 qr.TextBox1.Text = GetQRString(CAM1_img)
                 qr.Show()
@@ -489,7 +496,6 @@ Partial Public Class Scan
                         ' In merge mode only the first region is merged.
                         If (i < 2) Then
                             合并拍照(bmp)
-                            CAM1_img.Dispose()
                             bmp.Dispose()
                         End If
                     Else
@@ -513,12 +519,11 @@ Partial Public Class Scan
                         ElseIf Config.命名方式 = 3 Then
                             strFileName = BarCodeStr
                             If strFileName <> "" Then
-                                If strFileName <> (BarString) Then
-                                    BarString = strFileName
-                                    BarCount = 0
+                                If Not BarCounts.ContainsKey(strFileName) Then
+                                    BarCounts(strFileName) = 0
                                 Else
-                                    BarCount += 1
-                                    suffix = CStr(BarCount)
+                                    BarCounts(strFileName) += 1
+                                    suffix = CStr(BarCounts(strFileName))
                                     strFileName = strFileName + "_" + suffix
                                 End If
                             Else
@@ -546,8 +551,7 @@ Partial Public Class Scan
                         If CheckBox保留素材.Checked = False And multiPDFCombine = True Then
                             bmp.Dispose()
                             bmpTemp.Dispose()
-                            CAM1_img.Dispose()
-                            Exit Sub
+                            Continue For
                         End If
                         Dim fileExtend As String
                         If ComboBox文件类型.SelectedIndex = 1 Then
@@ -605,6 +609,12 @@ Partial Public Class Scan
                             Catch save_ex As Exception
                             End Try
                         End If
+                        If Not IO.File.Exists(strFilePath) Then
+                            MsgBox("保存失败：" & strFilePath)
+                            bmp.Dispose()
+                            bmpTemp.Dispose()
+                            Continue For
+                        End If
                         If (CheckBoxQR.Checked) Then
                             qr.TextBox1.Text = GetQRString(bmp)
                             qr.Show()
@@ -624,10 +634,10 @@ Partial Public Class Scan
                             isCopy = False
                         End If
                     End If
-                    bmp.Dispose()
-                    bmpTemp.Dispose()
                     UpdateSuffix()
                 End If
+                bmp.Dispose()
+                bmpTemp.Dispose()
             Else
                 failCount += 1
             End If

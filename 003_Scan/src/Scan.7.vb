@@ -135,6 +135,8 @@ Partial Public Class Scan
             g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             g.DrawString("请把身份证翻转拍照", f, drawBrush, New PointF(2, 2))
             g.Dispose()
+            f.Dispose()
+            drawBrush.Dispose()
             IdCardDlg.PictureBox2.BackgroundImage = bmpTmp
         ElseIf takePhotoCount = 2 Then
             If twoBmp Is Nothing = False Then
@@ -146,9 +148,8 @@ Partial Public Class Scan
             g.DrawImage(bm, 0, 0)
             g.Dispose()
 
-            If backGroupBmp Is Nothing = False Then
-                backGroupBmp.Dispose()
-            End If
+            ' The first side's preview stays in PictureBox1; the hint it showed in PictureBox2 goes.
+            IdCardDlg.PictureBox2.BackgroundImage?.Dispose()
             backGroupBmp = New Bitmap(bm.Width \ 4, bm.Height \ 4)
             Dim g_bg As Graphics = Graphics.FromImage(backGroupBmp)
             g_bg.DrawImage(twoBmp, 0, 0, bm.Width \ 4, bm.Height \ 4)
@@ -291,8 +292,9 @@ Partial Public Class Scan
             If mergeCount = 4 Then
                 ImagesJoin.Label1.Text = "4 正在合并..."
                 Timer图像合并.Enabled = True
-                takePhotoCount = 0
             End If
+            ' The fourth shot always ends the round, also when the count was switched to two.
+            takePhotoCount = 0
 
         End If
 
@@ -517,12 +519,11 @@ Partial Public Class Scan
             Else
                 ' A repeated barcode gets a running number and a new barcode restarts it, for
                 ' example ABC, ABC_1, ABC_2, then XYZ.
-                If FileName <> BarString Then
-                    BarString = FileName
-                    BarCount = 0
+                If Not BarCounts.ContainsKey(FileName) Then
+                    BarCounts(FileName) = 0
                 Else
-                    BarCount = BarCount + 1
-                    strSuffix = BarCount
+                    BarCounts(FileName) += 1
+                    strSuffix = BarCounts(FileName)
                     FileName = FileName & "_" & strSuffix
                 End If
             End If

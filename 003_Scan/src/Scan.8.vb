@@ -104,6 +104,9 @@ Partial Public Class Scan
         tempg.DrawString(mWaterMark.水印内容, tempf, myBrush, tempp)
         tempg.DrawString(timeStr, tempfTimes, myBrush, tempTimes)
         tempg.Dispose()
+        myBrush.Dispose()
+        tempf.Dispose()
+        tempfTimes.Dispose()
         ' The input bitmap is disposed here, so callers must stop using mbmp and keep only the
         ' returned bitmap, which they then own.
         tempBitMap.Dispose()
@@ -194,14 +197,14 @@ Partial Public Class Scan
         End If
 
         Clipboard.SetDataObject(DBNull.Value)
+        ' Every selected file goes into one data object.
+        Dim aryFiles As Array
+        aryFiles = Array.CreateInstance(Type.GetType("System.String"), ListView1.SelectedItems.Count)
         For Each oItem As ListViewItem In ListView1.SelectedItems
-            Dim aryFiles As Array
-            aryFiles = Array.CreateInstance(Type.GetType("System.String"), 1)
-            aryFiles.SetValue(oItem.Name, 0)
-
-            Dim dataObj As DataObject = New DataObject("FileNameW", aryFiles)
-            Clipboard.SetDataObject(dataObj, True)
+            aryFiles.SetValue(oItem.Name, ListView1.SelectedItems.IndexOf(oItem))
         Next
+        Dim dataObj As DataObject = New DataObject("FileNameW", aryFiles)
+        Clipboard.SetDataObject(dataObj, True)
     End Sub
 
     ''' <summary>
@@ -223,6 +226,8 @@ Partial Public Class Scan
             ' The folder keeps its trailing backslash, so "D:\scan\a.jpg" gives "D:\scan\". With
             ' no backslash, nIndex is -1 and the folder is empty.
             renameFolder = Microsoft.VisualBasic.Left(FileName, nIndex + 1)
+            ' Only the first selected item is edited, so its name is the one kept.
+            Exit For
         Next
         ' Mono's ListView starts label edits on right-clicks and then throws in ItemsMouseDown, so
         ' label editing is on only for this rename.
@@ -325,13 +330,14 @@ Partial Public Class Scan
 
     ''' <summary>
     ''' This handler has two modes. With isCopytoprint set, the single file at printpath is printed
-    ''' once and the flag is cleared. Otherwise every selected file is drawn in turn onto this same
-    ''' page. HasMorePages is never set, so each job is one page.
+    ''' once and the flag is cleared. Otherwise each selected file is drawn on a page of its own,
+    ''' printItem counting them, and HasMorePages asks for the next.
     ''' </summary>
+    Private printItem As Integer
     Public Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
         ' Mono's print Graphics draws a picture one unit per point (1/72 inch) while this layout
         ' is in hundredths of an inch, so the pictures are scaled to match (not in a preview). The
-        ' scale is set, not added: a preview adds this handler again for the same page.
+        ' scale is set, not added.
         If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso Not PrintDocument1.PrintController.IsPreview Then e.Graphics.Transform = New Drawing2D.Matrix(0.72F, 0, 0, 0.72F, 0, 0)
         If isCopytoprint Then
             isCopytoprint = False
@@ -456,7 +462,7 @@ Partial Public Class Scan
         Else
 
             If ListView1.SelectedItems.Count > 0 Then
-                For Each oItem As ListViewItem In ListView1.SelectedItems
+                Dim oItem As ListViewItem = ListView1.SelectedItems(printItem)
                     Dim myString As String
                     myString = oItem.Name
                     Dim bmp As Bitmap = New Bitmap(myString)
@@ -539,7 +545,9 @@ Partial Public Class Scan
                         newImage.Dispose()
                     End If
 
-                Next oItem
+                printItem += 1
+                e.HasMorePages = printItem < ListView1.SelectedItems.Count
+                If Not e.HasMorePages Then printItem = 0
             End If
 
         End If
@@ -557,7 +565,6 @@ Partial Public Class Scan
         Next
 
         PrintPreviewDialog1.Document = PrintDocument1
-        AddHandler PrintDocument1.PrintPage, AddressOf PrintDocument1_PrintPage
         ' Zoom 1 shows the preview at 100 percent.
         PrintPreviewDialog1.PrintPreviewControl.Zoom = 1
         PrintPreviewDialog1.WindowState = FormWindowState.Normal

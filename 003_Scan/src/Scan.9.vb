@@ -71,7 +71,7 @@ Partial Public Class Scan
             End Select
             sImgWidth = GetCamPixWidths(mySecCam.id, mode)
             sImgHeight = GetCamPixHeights(mySecCam.id, mode)
-            If sImgWidth Is Nothing Then
+            If sImgWidth Is Nothing OrElse sImgWidth.Length = 0 Then
                 Exit Sub
             End If
             ComboBox副头分辨率.Items.Clear()
@@ -123,6 +123,8 @@ Partial Public Class Scan
             ' unchecked again, which runs the Else branch below.
             If count > 1 Then
                 CheckAndOpenSecCam()
+                ' A camera that failed to open has unchecked the box again and hidden the overlay.
+                If Not CheckBox打开副摄像头.Checked Then Exit Sub
                 ' A stored coordinate of 0 on either axis counts as unset and puts the overlay at
                 ' Panel11's top-left corner.
                 If (Config.secCamLeft = 0) Or (Config.secCamTop = 0) Then
@@ -292,6 +294,7 @@ Partial Public Class Scan
             Dim bmp256 As New Bitmap(mySecCam.width, mySecCam.height, mySecCam.width, PixelFormat.Format8bppIndexed, CType(getptr(secBuf), IntPtr))
             bmp256.Palette = GetPalette()
             bmp = CType(bmp256.Clone, Bitmap)
+            bmp256.Dispose()
         ElseIf ComboBox颜色格式.SelectedIndex = 2 Then
             toGray8Bit(secBuf, mySecCam.width, mySecCam.height)
 
@@ -304,6 +307,7 @@ Partial Public Class Scan
             Dim bmp1 As New Bitmap(mySecCam.width, mySecCam.height, mySecCam.width, PixelFormat.Format8bppIndexed, CType(getptr(secBuf), IntPtr))
             bmp1.Palette = GetPalette()
             bmp = CType(bmp1.Clone, Bitmap)
+            bmp1.Dispose()
 
         End If
         If myMainCam.isWaterMark = True Then
@@ -495,7 +499,7 @@ Partial Public Class Scan
         End Select
         sImgWidth = GetCamPixWidths(mySecCam.id, mode)
         sImgHeight = GetCamPixHeights(mySecCam.id, mode)
-        If sImgWidth Is Nothing Then
+        If sImgWidth Is Nothing OrElse sImgWidth.Length = 0 Then
             Exit Sub
         End If
         mySecCam.width = sImgWidth(0)
@@ -753,11 +757,11 @@ Partial Public Class Scan
             Panel10.Height = Panel11.Height - 10
             Panel10.Width = CInt(Panel10.Height * mySecCam.width / mySecCam.height)
         End If
-        If Config.secCamLeft + Panel10.Width > Panel11.Width Then
+        If Config.secCamLeft + Panel10.Width > Panel11.Left + Panel11.Width Then
             Config.secCamLeft = Panel11.Left + Panel11.Width - Panel10.Width
             Panel10.Left = Config.secCamLeft
         End If
-        If Config.secCamTop + Panel10.Height > Panel11.Height Then
+        If Config.secCamTop + Panel10.Height > Panel11.Top + Panel11.Height Then
             Config.secCamTop = Panel11.Top + Panel11.Height - Panel10.Height
             Panel10.Top = Config.secCamTop
         End If

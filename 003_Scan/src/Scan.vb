@@ -91,7 +91,9 @@ Partial Public Class Scan
     End Sub
 
     Public Sub 纸张检测()
-        Me.BeginInvoke(New EventHandler(AddressOf 数据复制), Me, EventArgs.Empty)
+        ' 数据复制 loops for good, so it runs on a background thread of its own, not the UI thread.
+        Dim copyThread As New Thread(Sub() 数据复制(Me, EventArgs.Empty)) With {.IsBackground = True}
+        copyThread.Start()
     End Sub
     Public Sub 数据复制(ByVal sender As System.Object, ByVal e As System.EventArgs)
         While 1
@@ -180,7 +182,7 @@ Partial Public Class Scan
             ' Every non-empty result is also appended, with a timestamp, to a text file on the
             ' desktop.
             writer = System.IO.File.AppendText(Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & IO.Path.DirectorySeparatorChar & "二维码识别结果.txt")
-            writer.Write(DateTime.Now.ToString("yyyy-MM-dd hh:mm:ss") & vbCrLf & result & vbCrLf & vbCrLf)
+            writer.Write(DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") & vbCrLf & result & vbCrLf & vbCrLf)
             writer.Close()
         End If
         ReDim imageBuf(0)
@@ -246,6 +248,7 @@ Partial Public Class Scan
             pixel = pixel + 1
         Next
         bmp.UnlockBits(bmpData)
+        bmp.Dispose()
         ibuf = outBuf
     End Sub
 
@@ -325,6 +328,7 @@ Partial Public Class Scan
         For idx As Integer = 0 To 255
             palette.Entries(idx) = Color.FromArgb(idx, idx, idx)
         Next
+        bmp.Dispose()
         Return palette
     End Function
 
@@ -410,7 +414,6 @@ Partial Public Class Scan
         pdf_start(pdfPathBytes)
         Dim pageBytes() As Byte
         Dim pageBmp As Bitmap
-        Dim fs As System.IO.FileStream
         Dim tempBytes() As Byte
         Dim tempJpg As String
         Dim srcImg As Bitmap
@@ -428,10 +431,8 @@ Partial Public Class Scan
                     pdf_addPage(pageBytes)
                 Else
                     tempJpg = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & IO.Path.DirectorySeparatorChar & "tempxx.jpg"
-                    fs = New System.IO.FileStream(listPaths(idx), System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                    srcImg = CType(Image.FromStream(fs, False), Bitmap)
-                    fs.Flush()
-                    fs.Close()
+                    ' The file is read whole into a memory stream, which the image keeps while it is drawn.
+                    srcImg = CType(Image.FromStream(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(listPaths(idx))), False), Bitmap)
                     pageBmp = New Bitmap(srcImg.Width, srcImg.Height)
                     Using pageGraphics As Graphics = Graphics.FromImage(pageBmp)
                         pageGraphics.DrawImage(srcImg, 0, 0, srcImg.Width, srcImg.Height)

@@ -43,5 +43,9 @@ Namespace org.pdfbox.pdmodel
         Public Sub save(ByVal path As String)
             document.Save(path)
         End Sub
+
+        Public Sub close()
+            document.Dispose()
+        End Sub
     End Class
 End Namespace

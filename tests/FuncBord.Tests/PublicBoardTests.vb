@@ -77,6 +77,22 @@ Public Class PublicBoardTests
         Assert.True(Directory.Exists(folder))
     End Sub
 
+    ' F1: with a Scan already running the toolbar starts none, and still reads the settings.
+    <Fact>
+    Public Sub LoadWhileScanRunsStillReadsTheSettings()
+        Dim scanStandIn = Path.Combine(Path.GetTempPath(), "Scan.exe")
+        File.Copy(Path.Combine(binDir, "Board.exe"), scanStandIn, True)
+        Dim standIn = Process.Start(scanStandIn)
+        Try
+            Assert.True(Running("Scan"))
+            board.Show()
+            Assert.Equal("0", RegistryKey().GetValue("CamID"))
+            Assert.Empty(ScanProcesses())
+        Finally
+            standIn.Kill()
+        End Try
+    End Sub
+
     ' F1 and F2: path.xml names the whiteboard (the last bord wins) and its button starts it.
     <Fact>
     Public Sub WhiteboardButtonStartsTheBoardNamedInPathXml()
