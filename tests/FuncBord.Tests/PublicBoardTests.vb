@@ -87,7 +87,7 @@ Public Class PublicBoardTests
             Assert.True(Running("Scan"))
             board.Show()
             Assert.Equal("0", RegistryKey().GetValue("CamID"))
-            Assert.Empty(ScanProcesses())
+            Assert.Single(ScanProcesses())
         Finally
             standIn.Kill()
         End Try

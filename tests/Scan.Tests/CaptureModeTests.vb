@@ -36,7 +36,12 @@ Public Class CaptureModeTests
         Using merged = Image.FromFile(Shots(scan.Button主头拍照, 4))
             Assert.Equal(New Size(8000, 1600), merged.Size)
         End Using
+        ' Switched to two after three of four shots: the fourth ends the round, then two merge.
+        Shots(scan.Button主头拍照, 3, 0)
         scan.CheckBoxTwo.Checked = True
+        Using merged = Image.FromFile(Shots(scan.Button主头拍照, 3))
+            Assert.Equal(New Size(4000, 1600), merged.Size)
+        End Using
         scan.CheckBox垂直.Checked = True
         scan.CheckBox图像合并.Checked = False
     End Sub
@@ -79,7 +84,7 @@ Public Class CaptureModeTests
         Dim printed = PrintedFiles()
         Dim both = Shots(scan.Bt_IDCard, 2)
         Assert.Equal(0, CInt(Field("takePhotoCount")))
-        Assert.True(Global.Scan.My.MyProject.Forms.IdCardDlg.PictureBox1.BackgroundImage IsNot Nothing)
+        Assert.True(Global.Scan.My.MyProject.Forms.IdCardDlg.PictureBox1.BackgroundImage.Width > 0)
         Using sides = Image.FromFile(both)
             Assert.Equal(Imaging.ImageFormat.Jpeg.Guid, sides.RawFormat.Guid)
             Assert.InRange(sides.Height, 780, 800)
@@ -120,13 +125,14 @@ Public Class CaptureModeTests
         Assert.False(Global.Scan.My.MyProject.Forms.MultiPDFDlg.Visible)
         Assert.Null(PdfPages(multi))
         Assert.Equal(3, PdfPages(multi, "secret"))
+        Assert.Null(PdfPages(multi, "master"))
         Dim permissions = Regex.Match(File.ReadAllText(multi, Text.Encoding.GetEncoding(28591)), "/P (-?\d+)").Groups.Item(1).Value
         Assert.Equal(0, CInt(permissions) And 4)
         scan.CheckBoxPDF加密.Checked = False
     End Sub
 
     ' S10: barcode mode names the file after the barcode, a repeat gets _1, and a page without
-    ' one gets the time.
+    ' one gets the time to the millisecond.
     <Fact>
     Public Sub BarcodeModeNamesFilesAfterTheBarcode()
         Using code = ToolImage("zint", "-b 20 --scale=3 -d ABC-12345")
@@ -136,6 +142,22 @@ Public Class CaptureModeTests
         NewSaveFolder()
         Assert.Equal("ABC-12345.jpg", Path.GetFileName(Shots(scan.Bt_BarCode, 1)))
         Assert.Equal("ABC-12345_1.jpg", Path.GetFileName(Shots(scan.Bt_BarCode, 1)))
+        ' Each barcode keeps its count: ABC-12345 after another code is ABC-12345_2.
+        Using code = ToolImage("zint", "-b 20 --scale=3 -d XYZ-9")
+            CameraSees(Sub(g) g.DrawImage(code, 500, 400))
+        End Using
+        WaitFor(Function() False, 1000)
+        Assert.Equal("XYZ-9.jpg", Path.GetFileName(Shots(scan.Bt_BarCode, 1)))
+        Using code = ToolImage("zint", "-b 20 --scale=3 -d ABC-12345")
+            CameraSees(Sub(g) g.DrawImage(code, 500, 400))
+        End Using
+        WaitFor(Function() False, 1000)
+        Assert.Equal("ABC-12345_2.jpg", Path.GetFileName(Shots(scan.Bt_BarCode, 1)))
+        ' Two pages without a barcode in a row get names of their own.
+        CameraSees(Sub(g) Return)
+        WaitFor(Function() False, 1000)
+        Dim unread = {Shots(scan.Bt_BarCode, 1), Shots(scan.Bt_BarCode, 1)}
+        Assert.NotEqual(unread(0), unread(1))
         Assert.Equal("", scan.GetBarCode(Field("bufo"), 16, 16))
     End Sub
 
@@ -154,6 +176,7 @@ Public Class CaptureModeTests
         Shots(scan.Button主头拍照, 1)
         Assert.Equal("你好，二维码", Global.Scan.My.MyProject.Forms.qr.TextBox1.Text)
         Assert.Contains("你好，二维码", File.ReadAllText(results))
+        Assert.Contains(DateTime.Now.ToString("yyyy-MM-dd HH:"), File.ReadAllText(results))
         scan.CheckBoxQR.Checked = False
         Using blank As New Bitmap(64, 64)
             Assert.Equal("", scan.GetQRString(blank))

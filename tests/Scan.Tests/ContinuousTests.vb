@@ -148,6 +148,12 @@ Public Class ContinuousTests
             Assert.InRange(scan.Panel10.Top, scan.Panel11.Top, scan.Panel11.Bottom - scan.Panel10.Height)
             Assert.Equal(scan.Panel10.Location, New Point(scan.Config.secCamLeft, scan.Config.secCamTop))
         Next
+        ' A picture that fits stays where it is when the main camera is reopened.
+        Drag(scan.Panel10, New Point(20, 10), New Point(10, 10))
+        Dim place = scan.Panel10.Location
+        scan.ComboBox主头分辨率.SelectedIndex = If(scan.ComboBox主头分辨率.SelectedIndex = 0, 1, 0)
+        Assert.True(WaitFor(Function() Not scan.Timer2切换.Enabled))
+        Assert.Equal(place, scan.Panel10.Location)
         scan.CheckBox打开副摄像头.Checked = False
     End Sub
 End Class

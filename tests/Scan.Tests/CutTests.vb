@@ -27,7 +27,8 @@ Public Class CutTests
         scan.CheckBox自动纠偏.Checked = False
     End Sub
 
-    ' S3: with several pages on, each page of a two-page view gives its own file.
+    ' S3: with several pages on, each page of a two-page view gives its own file, the first is
+    ' merged in merge mode, and both join a multi-page PDF.
     <Fact>
     Public Sub SeveralPagesGiveOneFileEach()
         Using view As New Bitmap(1600, 1200, PixelFormat.Format24bppRgb)
@@ -48,6 +49,24 @@ Public Class CutTests
         Dim sizes = Directory.GetFiles(folder).Select(Function(f) Image.FromFile(f).Size).OrderBy(Function(s) s.Width).ToList()
         Assert.InRange(sizes(0).Width, 490, 510)
         Assert.InRange(sizes(1).Height, 790, 810)
+        ' Merging takes the first page and the preview goes on.
+        scan.CheckBox图像合并.Checked = True
+        scan.Button主头拍照.PerformClick()
+        Assert.True(WaitFor(Function() Global.Scan.My.MyProject.Forms.ImagesJoin.Label1.Text = "1"))
+        Dim frame = Field("bm")
+        Assert.True(WaitFor(Function() Field("bm") IsNot frame))
+        scan.CheckBox图像合并.Checked = False
+        ' While a multi-page PDF is open, both pages go into it and no file is kept.
+        Dim pdfFolder = NewSaveFolder()
+        scan.CheckBox保留素材.Checked = False
+        scan.Bt_MultiPDF.PerformClick()
+        Assert.True(WaitFor(Function() CInt(Field("thePdfCount")) = 1))
+        scan.Button主头拍照.PerformClick()
+        Assert.True(WaitFor(Function() CInt(Field("thePdfCount")) = 3), "pages in the PDF: " & CInt(Field("thePdfCount")))
+        Assert.Empty(Directory.GetFiles(pdfFolder))
+        Global.Scan.My.MyProject.Forms.MultiPDFDlg.Button完成.PerformClick()
+        Assert.Equal(3, PdfPages(Directory.GetFiles(pdfFolder, "*.pdf").Single()))
+        scan.CheckBox保留素材.Checked = True
         scan.RadioButton单图.Checked = True
         scan.CheckBox自动纠偏.Checked = False
     End Sub

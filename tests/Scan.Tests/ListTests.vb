@@ -33,13 +33,15 @@ Public Class ListTests
         Dim shell = File.ReadAllLines(shellLog)
         Assert.Equal({"xdg-open " & first, "xdg-open " & first, "properties " & first}, shell)
 
+        ' Copy takes every selected file; rename edits the first of them.
+        SelectItems(0, 1)
         scan.复制ToolStripMenuItem.PerformClick()
-        Assert.Equal({first}, CType(Clipboard.GetDataObject().GetData("FileNameW"), String()))
+        Assert.Equal({first, second}, CType(Clipboard.GetDataObject().GetData("FileNameW"), String()))
 
         scan.重命名ToolStripMenuItem.PerformClick()
         Run("ListView1_AfterLabelEdit", scan.ListView1, New LabelEditEventArgs(0, "renamed.bmp"))
         Dim renamed = Path.Combine(folder, "renamed.bmp")
-        Assert.True(File.Exists(renamed))
+        Assert.True(File.Exists(renamed) AndAlso File.Exists(second))
         Assert.Equal(renamed, scan.ListView1.Items(0).Name)
         scan.ListView1.Items(0).Text = "renamed.bmp"
         For Each refused In {"a?b", Path.GetFileName(second)}
@@ -57,15 +59,21 @@ Public Class ListTests
         scan.ToolStripMenuItem全选.PerformClick()
         Assert.Equal(2, scan.ListView1.SelectedItems.Count)
 
-        SelectItems(0)
+        ' Two selected files print on a page each.
         Dim printed = PrintedFiles()
         AnswerCommonDialog(scan.PrintDialog1, "accept_button", Sub() Return)
         scan.ToolStripMenuItem1.PerformClick()
         Assert.True(WaitFor(Function() PrintedFiles() = printed + 1, 120000), "nothing printed")
+        Assert.True(WaitFor(Function() PdfPages(Directory.GetFiles(PrintFolder(), "*.pdf").OrderBy(Function(f) File.GetLastWriteTime(f)).Last()).GetValueOrDefault() = 2, 10000), "not a page each")
 
-        Dim previewed = CloseNextWindow()
-        scan.ToolStripMenuItem2.PerformClick()
-        Assert.True(previewed())
+        ' A preview adds no second PrintPage handler.
+        For i = 1 To 2
+            Dim previewed = CloseNextWindow()
+            scan.ToolStripMenuItem2.PerformClick()
+            Assert.True(previewed())
+        Next
+        Dim printPage = CType(GetType(Printing.PrintDocument).GetField("PrintPage", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(scan.PrintDocument1), [Delegate])
+        Assert.Single(printPage.GetInvocationList())
 
         SelectItems(1)
         scan.删除ToolStripMenuItem.PerformClick()
@@ -87,23 +95,24 @@ Public Class ListTests
         Assert.Equal({0, 1, 2}, scan.ListView1.Items.Cast(Of ListViewItem)().Select(Function(item) item.ImageIndex))
     End Sub
 
-    ' Pictures to load, export and print: two BMPs, a PNG and a GIF.
+    ' Pictures to load, export and print: two BMPs, a PNG, a GIF and a TIFF named .tiff.
     Private Function Pictures(ByVal folder As String) As String()
-        Dim files = {"a.bmp", "b.bmp", "c.png", "d.gif"}.Select(Function(n) Path.Combine(folder, n)).ToArray()
+        Dim files = {"a.bmp", "b.bmp", "c.png", "d.gif", "e.tiff"}.Select(Function(n) Path.Combine(folder, n)).ToArray()
         For i = 0 To files.Length - 1
             Using picture As New Bitmap(400 + i * 100, 300)
                 Using g = Graphics.FromImage(picture)
                     g.Clear(Color.FromArgb(50 * i, 100, 200))
                 End Using
-                picture.Save(files(i), {Imaging.ImageFormat.Bmp, Imaging.ImageFormat.Bmp, Imaging.ImageFormat.Png, Imaging.ImageFormat.Gif}(i))
+                picture.Save(files(i), {Imaging.ImageFormat.Bmp, Imaging.ImageFormat.Bmp, Imaging.ImageFormat.Png, Imaging.ImageFormat.Gif, Imaging.ImageFormat.Tiff}(i))
             End Using
         Next
         Return files
     End Function
 
-    ' S21: loaded pictures are listed; the PDF export takes the BMPs and PNG (not the GIF) as one
-    ' PDF and, without 保留素材, deletes and unlists the selection; the TIFF export writes the TIFF and opens
-    ' it (libgdiplus cannot add frames: SaveAdd is not implemented, so it holds the first picture).
+    ' S21: loaded pictures are listed; the PDF export takes the BMPs, PNG and TIFF (not the GIF) as
+    ' one PDF and, without 保留素材, deletes and unlists the selection; the TIFF export writes the
+    ' TIFF and opens it, and says so when it fails (libgdiplus cannot add frames: SaveAdd is not
+    ' implemented, so a TIFF of several pictures fails here).
     <Fact>
     Public Sub LoadAndExport()
         StartScan()
@@ -117,23 +126,28 @@ Public Class ListTests
                                DialogField(scan.OpenFileDialog1, "disable_form_closed_event").SetValue(scan.OpenFileDialog1, True)
                            End Sub)
         scan.ButtonLoad.PerformClick()
-        Assert.Equal(4, scan.ListView1.Items.Count)
-        Assert.Equal(4, scan.ImageList1.Images.Count)
+        Assert.Equal(5, scan.ListView1.Items.Count)
+        Assert.Equal(5, scan.ImageList1.Images.Count)
         Assert.Equal(files(2), scan.ListView1.Items(2).Name)
 
         SelectItems(0, 1, 2, 3)
+        Dim failed = CloseNextWindow()
         scan.ButtonTIF.PerformClick()
-        Dim tiff = Directory.GetFiles(folder, "*.tiff").Single()
+        Assert.True(failed())
+        Assert.DoesNotContain("xdg-open", File.ReadAllText(shellLog))
+        SelectItems(1)
+        scan.ButtonTIF.PerformClick()
+        Dim tiff = Directory.GetFiles(folder, "*.tiff").Where(Function(f) f <> files(4)).OrderBy(Function(f) File.GetLastWriteTime(f)).Last()
         Using frames = Image.FromFile(tiff)
-            Assert.Equal(New Size(400, 300), frames.Size)
+            Assert.Equal(New Size(500, 300), frames.Size)
         End Using
         Assert.Contains("xdg-open " & tiff, File.ReadAllText(shellLog))
 
         scan.CheckBox保留素材.Checked = False
-        SelectItems(0, 1, 2, 3)
+        SelectItems(0, 1, 2, 3, 4)
         CloseNextWindow()
         scan.ButtonPDF.PerformClick()
-        Assert.Equal(3, PdfPages(Directory.GetFiles(folder, "*.pdf").Single()))
+        Assert.Equal(4, PdfPages(Directory.GetFiles(folder, "*.pdf").Single()))
         Assert.False(File.Exists(files(0)) OrElse File.Exists(files(2)))
         Assert.Equal(0, scan.ListView1.Items.Count)
         scan.CheckBox保留素材.Checked = True

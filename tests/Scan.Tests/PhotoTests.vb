@@ -26,6 +26,19 @@ Public Class PhotoTests
             End Using
         Next
         scan.ComboBox文件类型.SelectedIndex = 0
+        ' A photo that cannot be written, also a deskewed one, is reported and neither listed nor
+        ' counted.
+        scan.TextBox文件目录.Text = Path.Combine(folder, "missing")
+        Dim count = scan.ListView1.Items.Count, suffix = scan.TextBox后缀.Text
+        For Each deskew In {False, True}
+            scan.CheckBox自动纠偏.Checked = deskew
+            Dim reported = CloseNextWindow()
+            scan.Button主头拍照.PerformClick()
+            Assert.True(WaitFor(reported), "no message")
+            Assert.Equal(count, scan.ListView1.Items.Count)
+            Assert.Equal(suffix, scan.TextBox后缀.Text)
+        Next
+        scan.CheckBox自动纠偏.Checked = False
         scan.CheckBoxSound.Checked = False
     End Sub
 

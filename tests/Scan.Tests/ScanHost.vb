@@ -157,14 +157,18 @@ Public MustInherit Class ScanHost
     ''' The PDFs the printer stand-in (cups-pdf) has written into its output folder.
     ''' </summary>
     Protected Shared Function PrintedFiles() As Integer
-        Dim user = Environment.UserName
-        Dim home = File.ReadAllLines("/etc/passwd").Select(Function(l) l.Split(":"c)).First(Function(f) f(0) = user)(5)
-        Dim folder = Path.Combine(home, "PDF")
+        Dim folder = PrintFolder()
         Return If(Directory.Exists(folder), Directory.GetFiles(folder, "*.pdf").Length, 0)
     End Function
 
+    Protected Shared Function PrintFolder() As String
+        Dim user = Environment.UserName
+        Dim home = File.ReadAllLines("/etc/passwd").Select(Function(l) l.Split(":"c)).First(Function(f) f(0) = user)(5)
+        Return Path.Combine(home, "PDF")
+    End Function
+
     ''' <summary>
-    ''' Pages of a PDF (Nothing when it cannot be opened without a password).
+    ''' Pages of a PDF (Nothing when it cannot be opened without a password, or is not whole yet).
     ''' </summary>
     Protected Shared Function PdfPages(ByVal file As String, Optional ByVal password As String = Nothing) As Integer?
         Try
@@ -172,7 +176,7 @@ Public MustInherit Class ScanHost
                            PdfSharp.Pdf.IO.PdfReader.Open(file, password, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import))
                 Return pdf.PageCount
             End Using
-        Catch ex As PdfSharp.Pdf.IO.PdfReaderException
+        Catch ex As Exception
             Return Nothing
         End Try
     End Function

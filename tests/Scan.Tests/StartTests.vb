@@ -68,6 +68,9 @@ Public Class StartTests
         scan.ToolStripButton适合大小.PerformClick()
         Assert.Equal(fit, CInt(Field("放大倍数")))
         Assert.Equal(0, CInt(Field("图片起始Y")))
+        ' A small wheel step up zooms out like a whole notch.
+        Run("Scan_MouseWheel", scan, New MouseEventArgs(MouseButtons.None, 0, 0, 0, 20))
+        Assert.Equal(fit + 2, CInt(Field("放大倍数")))
     End Sub
 
     ' S4 and S19: a turn to the right is kept in RotateDir across a restart.
@@ -172,7 +175,8 @@ Public Class StartTests
         Return CType(Field("bm"), Bitmap).GetPixel(5, 5).R
     End Function
 
-    ' S19: settings changed in one run are there in the next.
+    ' S19: settings changed in one run are there in the next; S18: so are the brightness and
+    ' manual exposure, and without a saved exposure the manual one starts at its minimum + 2.
     <Fact>
     Public Sub SettingsSurviveARestart()
         StartScan()
@@ -180,11 +184,19 @@ Public Class StartTests
         scan.RadioButton2.Checked = True
         scan.TrackBar图像质量.Value = 55
         Run("TrackBar图像质量_Scroll", scan.TrackBar图像质量, EventArgs.Empty)
+        scan.TrackBar亮度.Value = 30
+        Run("TrackBar亮度_Scroll", scan.TrackBar亮度, EventArgs.Empty)
+        scan.CheckBox自动曝光.Checked = False
         CloseScan()
+        File.WriteAllLines(IniFile, File.ReadAllLines(IniFile).Select(Function(l) If(l.StartsWith("exposure="), "exposure=100", l)))
         StartScan()
         Assert.Equal(1, scan.ComboBox文件类型.SelectedIndex)
         Assert.True(scan.RadioButton2.Checked)
         Assert.Equal(55, scan.TrackBar图像质量.Value)
+        Assert.Equal(30, scan.TrackBar亮度.Value)
+        Assert.False(scan.CheckBox自动曝光.Checked)
+        Assert.Equal(scan.TrackBar曝光.Minimum + 2, scan.TrackBar曝光.Value)
+        scan.CheckBox自动曝光.Checked = True
         scan.ComboBox文件类型.SelectedIndex = 0
         scan.RadioButton1.Checked = True
     End Sub
@@ -196,6 +208,10 @@ Public Class StartTests
         Dim before = File.ReadAllLines(cameraLog).Count(Function(l) l.Contains("focus request"))
         scan.ToolStripButtonFocus.PerformClick()
         Assert.Equal(before + 1, File.ReadAllLines(cameraLog).Count(Function(l) l.Contains("focus request")))
+        ' The paper check's copying loop runs beside the window, which keeps showing frames.
+        Run("纸张检测")
+        Dim frame = Field("bm")
+        Assert.True(WaitFor(Function() Field("bm") IsNot frame))
     End Sub
 
     ' S23: closing releases the cameras in the timer's steps and writes the settings.
