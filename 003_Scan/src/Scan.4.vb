@@ -284,7 +284,7 @@ Partial Public Class Scan
                         name = name & "_" & namenum
                     End If
                 Else
-                    name = Format(Now, "yyyyMMddHHmmss")
+                    name = Format(Now, "yyyyMMddHHmmssfff")
                 End If
 
                 ' A name that FindChar flags is replaced by a timestamp.

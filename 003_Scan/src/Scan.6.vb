@@ -265,7 +265,7 @@ Partial Public Class Scan
                         strFileName = strFileName + "_" + suffix
                     End If
                 Else
-                    strFileName = Format(Now, "yyyyMMddHHmmss")
+                    strFileName = Format(Now, "yyyyMMddHHmmssfff")
                 End If
                 ' When FindChar reports a match, the name is replaced by the timestamp.
                 If FindChar(strFileName) Then
@@ -527,7 +527,7 @@ Partial Public Class Scan
                                     strFileName = strFileName + "_" + suffix
                                 End If
                             Else
-                                strFileName = Format(Now, "yyyyMMddHHmmss")
+                                strFileName = Format(Now, "yyyyMMddHHmmssfff")
                             End If
                             If FindChar(strFileName) Then
                                 strFileName = Format(Now, "yyyyMMddHHmmss")

@@ -515,7 +515,7 @@ Partial Public Class Scan
         ElseIf Config.命名方式 = 3 Then
             FileName = BarCodeStr
             If FileName = "" Then
-                FileName = Format(Now, "yyyyMMddHHmmss")
+                FileName = Format(Now, "yyyyMMddHHmmssfff")
             Else
                 ' A repeated barcode gets a running number and a new barcode restarts it, for
                 ' example ABC, ABC_1, ABC_2, then XYZ.
