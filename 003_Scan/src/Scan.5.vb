@@ -159,7 +159,16 @@ Partial Public Class Scan
                         End If
                     Next
                     If strFullPath <> "" Or encoderInfo IsNot Nothing Then
-                        proc_sub_rect.Save(strFullPath, encoderInfo, pram)
+                        Try
+                            proc_sub_rect.Save(strFullPath, encoderInfo, pram)
+                        Catch save_ex As Exception
+                            ' A page that cannot be written is reported, and neither listed nor counted.
+                            MsgBox("保存失败：" & strFullPath)
+                            proc_sub_rect.Dispose()
+                            proc_rotate_rect.Dispose()
+                            CAM1_img.Dispose()
+                            Return
+                        End Try
                     End If
 
                     Try '生成缩略图
@@ -316,7 +325,16 @@ Partial Public Class Scan
                         End If
                     Next
                     If strFullPath <> "" Or encoderInfo IsNot Nothing Then
-                        proc_sub_rect.Save(strFullPath, encoderInfo, PARAM)
+                        Try
+                            proc_sub_rect.Save(strFullPath, encoderInfo, PARAM)
+                        Catch save_ex As Exception
+                            ' A page that cannot be written is reported, and neither listed nor counted.
+                            MsgBox("保存失败：" & strFullPath)
+                            proc_sub_rect.Dispose()
+                            proc_rotate_rect.Dispose()
+                            CAM1_img.Dispose()
+                            Return
+                        End Try
                     End If
 
                     Try '生成缩略图
@@ -609,7 +627,16 @@ Partial Public Class Scan
                         End If
                     Next
                     If strFullPath <> "" Or encoderInfo IsNot Nothing Then
-                        proc_sub_rect.Save(strFullPath, encoderInfo, pram)
+                        Try
+                            proc_sub_rect.Save(strFullPath, encoderInfo, pram)
+                        Catch save_ex As Exception
+                            ' A page that cannot be written is reported, and neither listed nor counted.
+                            MsgBox("保存失败：" & strFullPath)
+                            proc_sub_rect.Dispose()
+                            proc_rotate_rect.Dispose()
+                            CAM1_img.Dispose()
+                            Return
+                        End Try
                     End If
 
                     Try '生成缩略图

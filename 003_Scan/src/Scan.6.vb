@@ -340,7 +340,10 @@ Partial Public Class Scan
                     End If
                 Next
                 If strFilePath <> "" Or Not myImageCodecInfo Is Nothing Then
-                    CAM1_img.Save(strFilePath, myImageCodecInfo, myEncoderParameters)
+                    Try
+                        CAM1_img.Save(strFilePath, myImageCodecInfo, myEncoderParameters)
+                    Catch save_ex As Exception
+                    End Try
                 End If
             ElseIf ComboBox文件类型.SelectedIndex = 0 Then
                 fileExtend = ".bmp"
@@ -568,7 +571,10 @@ Partial Public Class Scan
                                 End If
                             Next
                             If strFilePath <> "" Or Not myImageCodecInfo Is Nothing Then
-                                bmp.Save(strFilePath, myImageCodecInfo, myEncoderParameters)
+                                Try
+                                    bmp.Save(strFilePath, myImageCodecInfo, myEncoderParameters)
+                                Catch save_ex As Exception
+                                End Try
                             End If
                         ElseIf ComboBox文件类型.SelectedIndex = 0 Then
                             fileExtend = ".bmp"

@@ -673,6 +673,8 @@ Partial Public Class Scan
             CAM_ProSetA(0, 亮度默认值, 2)
             Label亮度.Text = 亮度默认值
             TrackBar亮度.Value = 亮度默认值
+            ' Kept in Config as a scroll would, so the next start does not bring back the old value.
+            Config.亮度值 = 亮度默认值
             If Not Config.是否自动曝光 Then
                 ' Setting the box fires CheckBox自动曝光_CheckedChanged, which turns automatic
                 ' exposure on in the camera.

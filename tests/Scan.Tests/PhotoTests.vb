@@ -26,19 +26,23 @@ Public Class PhotoTests
             End Using
         Next
         scan.ComboBox文件类型.SelectedIndex = 0
-        ' A photo that cannot be written, also a deskewed one, is reported and neither listed nor
-        ' counted.
+        ' A photo that cannot be written (BMP, deskewed, JPEG, document) is reported and neither
+        ' listed nor counted, and the preview goes on.
         scan.TextBox文件目录.Text = Path.Combine(folder, "missing")
         Dim count = scan.ListView1.Items.Count, suffix = scan.TextBox后缀.Text
-        For Each deskew In {False, True}
-            scan.CheckBox自动纠偏.Checked = deskew
+        For Each shot In {0, 1, 2, 3}
+            scan.CheckBox自动纠偏.Checked = (shot = 1)
+            scan.ComboBox文件类型.SelectedIndex = If(shot = 2, 1, 0)
             Dim reported = CloseNextWindow()
-            scan.Button主头拍照.PerformClick()
+            If shot = 3 Then scan.Bt_Document.PerformClick() Else scan.Button主头拍照.PerformClick()
             Assert.True(WaitFor(reported), "no message")
             Assert.Equal(count, scan.ListView1.Items.Count)
             Assert.Equal(suffix, scan.TextBox后缀.Text)
         Next
+        Dim frame = Field("bm")
+        Assert.True(WaitFor(Function() Field("bm") IsNot frame))
         scan.CheckBox自动纠偏.Checked = False
+        scan.ComboBox文件类型.SelectedIndex = 0
         scan.CheckBoxSound.Checked = False
     End Sub
 

@@ -196,7 +196,12 @@ Public Class StartTests
         Assert.Equal(30, scan.TrackBar亮度.Value)
         Assert.False(scan.CheckBox自动曝光.Checked)
         Assert.Equal(scan.TrackBar曝光.Minimum + 2, scan.TrackBar曝光.Value)
-        scan.CheckBox自动曝光.Checked = True
+        ' The default button's brightness is the one the next start brings back.
+        scan.Button默认.PerformClick()
+        CloseScan()
+        StartScan()
+        Assert.Equal(0, scan.TrackBar亮度.Value)
+        Assert.True(scan.CheckBox自动曝光.Checked)
         scan.ComboBox文件类型.SelectedIndex = 0
         scan.RadioButton1.Checked = True
     End Sub
