@@ -43,6 +43,16 @@ Partial Public Class Scan
     Dim printpath As String
 
     ''' <summary>
+    ''' Reports a page that could not be written and releases the bitmaps made for it.
+    ''' </summary>
+    Private Sub SaveFailed(ByVal path As String, ByVal ParamArray images() As Bitmap)
+        MsgBox("保存失败：" & path)
+        For Each picture As Bitmap In images
+            picture.Dispose()
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Captures one page, straightens it and saves it as a JPEG. Document mode also corrects the
     ''' page direction, and copy mode can send the file to print.
     ''' </summary>
@@ -163,10 +173,7 @@ Partial Public Class Scan
                             proc_sub_rect.Save(strFullPath, encoderInfo, pram)
                         Catch save_ex As Exception
                             ' A page that cannot be written is reported, and neither listed nor counted.
-                            MsgBox("保存失败：" & strFullPath)
-                            proc_sub_rect.Dispose()
-                            proc_rotate_rect.Dispose()
-                            CAM1_img.Dispose()
+                            SaveFailed(strFullPath, proc_sub_rect, proc_rotate_rect, CAM1_img)
                             Return
                         End Try
                     End If
@@ -329,10 +336,7 @@ Partial Public Class Scan
                             proc_sub_rect.Save(strFullPath, encoderInfo, PARAM)
                         Catch save_ex As Exception
                             ' A page that cannot be written is reported, and neither listed nor counted.
-                            MsgBox("保存失败：" & strFullPath)
-                            proc_sub_rect.Dispose()
-                            proc_rotate_rect.Dispose()
-                            CAM1_img.Dispose()
+                            SaveFailed(strFullPath, proc_sub_rect, proc_rotate_rect, CAM1_img)
                             Return
                         End Try
                     End If
@@ -631,10 +635,7 @@ Partial Public Class Scan
                             proc_sub_rect.Save(strFullPath, encoderInfo, pram)
                         Catch save_ex As Exception
                             ' A page that cannot be written is reported, and neither listed nor counted.
-                            MsgBox("保存失败：" & strFullPath)
-                            proc_sub_rect.Dispose()
-                            proc_rotate_rect.Dispose()
-                            CAM1_img.Dispose()
+                            SaveFailed(strFullPath, proc_sub_rect, proc_rotate_rect, CAM1_img)
                             Return
                         End Try
                     End If

@@ -389,8 +389,7 @@ Partial Public Class Scan
             End If
             ' A file that was not written is reported, and neither listed nor counted.
             If Not IO.File.Exists(strFilePath) Then
-                MsgBox("保存失败：" & strFilePath)
-                CAM1_img.Dispose()
+                SaveFailed(strFilePath, CAM1_img)
                 Return
             End If
             If (CheckBoxQR.Checked) Then
@@ -616,9 +615,7 @@ Partial Public Class Scan
                             End Try
                         End If
                         If Not IO.File.Exists(strFilePath) Then
-                            MsgBox("保存失败：" & strFilePath)
-                            bmp.Dispose()
-                            bmpTemp.Dispose()
+                            SaveFailed(strFilePath, bmp, bmpTemp)
                             Continue For
                         End If
                         If (CheckBoxQR.Checked) Then
