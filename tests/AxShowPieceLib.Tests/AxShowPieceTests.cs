@@ -5,7 +5,7 @@ namespace AxShowPieceLib.Tests
 
     public class AxShowPieceTests
     {
-        // L1: before the ActiveX control exists every method raises the state error naming it.
+        // Before the ActiveX control exists every method raises the state error naming it.
         [Fact]
         public void MethodsBeforeTheControlIsCreatedRaiseTheStateError()
         {

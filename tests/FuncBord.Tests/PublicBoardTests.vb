@@ -64,7 +64,7 @@ Public Class PublicBoardTests
         Return My.Computer.Registry.CurrentUser.OpenSubKey("ljbpathconfig")
     End Function
 
-    ' F1: the toolbar sits at the bottom-right, creates the registry key and the save folder.
+    ' The toolbar sits at the bottom-right, creates the registry key and the save folder.
     <Fact>
     Public Sub LoadPlacesTheToolbarAndCreatesTheSettings()
         board.Show()
@@ -77,7 +77,7 @@ Public Class PublicBoardTests
         Assert.True(Directory.Exists(folder))
     End Sub
 
-    ' F1: with a Scan already running the toolbar starts none, and still reads the settings.
+    ' With a Scan already running the toolbar starts none, and still reads the settings.
     <Fact>
     Public Sub LoadWhileScanRunsStillReadsTheSettings()
         Dim scanStandIn = Path.Combine(Path.GetTempPath(), "Scan.exe")
@@ -93,7 +93,7 @@ Public Class PublicBoardTests
         End Try
     End Sub
 
-    ' F1 and F2: path.xml names the whiteboard (the last bord wins) and its button starts it.
+    ' path.xml names the whiteboard (the last bord wins) and its button starts it.
     <Fact>
     Public Sub WhiteboardButtonStartsTheBoardNamedInPathXml()
         Dim myBoard = Path.Combine(Path.GetTempPath(), "MyBoard.exe")
@@ -105,7 +105,7 @@ Public Class PublicBoardTests
         Assert.Empty(Process.GetProcessesByName("Board"))
     End Sub
 
-    ' F1: a bord that names no file falls back to Board.exe beside the program.
+    ' A bord that names no file falls back to Board.exe beside the program.
     <Fact>
     Public Sub MissingBoardFallsBackToBoardBesideTheProgram()
         File.WriteAllText(Path.Combine(binDir, "path.xml"), "<path><bord>/nowhere/Board.exe</bord></path>")
@@ -114,7 +114,7 @@ Public Class PublicBoardTests
         Assert.True(Running("Board"))
     End Sub
 
-    ' F4: the scan button ends ShowPiece and Browser and starts Scan.
+    ' The scan button ends ShowPiece and Browser and starts Scan.
     <Fact>
     Public Sub ScanButtonEndsTheOtherPrograms()
         board.Show()
@@ -127,7 +127,7 @@ Public Class PublicBoardTests
         Assert.NotEmpty(ScanProcesses())
     End Sub
 
-    ' F5: the ShowPiece button ends Browser and starts ShowPiece once.
+    ' The ShowPiece button ends Browser and starts ShowPiece once.
     <Fact>
     Public Sub ShowPieceButtonStartsShowPieceOnce()
         StartStandIn("Browser")
@@ -140,7 +140,7 @@ Public Class PublicBoardTests
         Assert.Single(Process.GetProcessesByName("ShowPiece"))
     End Sub
 
-    ' F6: the edit button ends ShowPiece and starts Browser once.
+    ' The edit button ends ShowPiece and starts Browser once.
     <Fact>
     Public Sub EditButtonStartsBrowserOnce()
         StartStandIn("ShowPiece")
@@ -153,7 +153,7 @@ Public Class PublicBoardTests
         Assert.Single(Process.GetProcessesByName("Browser"))
     End Sub
 
-    ' F5 and F6 while short-lived processes end during the look-ups: the toolbar stays open.
+    ' While short-lived processes end during the look-ups, the toolbar stays open.
     <Fact>
     Public Sub ButtonsKeepWorkingWhileProcessesEnd()
         Dim churn = Process.Start("/bin/sh", "-c ""while :; do /bin/true; done""")
@@ -167,7 +167,7 @@ Public Class PublicBoardTests
         Assert.True(Running("ShowPiece"))
     End Sub
 
-    ' F7: exit ends every named program, closes the toolbar and turns off the registry's light.
+    ' Exit ends every named program, closes the toolbar and turns off the registry's light.
     <Fact>
     Public Sub ExitEndsEverythingAndTurnsTheLightOff()
         Dim log = Path.GetTempFileName()
@@ -187,7 +187,7 @@ Public Class PublicBoardTests
         Environment.SetEnvironmentVariable("LEDCONTROL_LOG", Nothing)
     End Sub
 
-    ' F8: dragging with the left button moves the toolbar and keeps it inside the working area.
+    ' Dragging with the left button moves the toolbar and keeps it inside the working area.
     <Fact>
     Public Sub DraggingMovesTheToolbarInsideTheWorkingArea()
         board.Show()

@@ -20,7 +20,7 @@ Public Class CaptureModeTests
         Return scan.ListView1.Items(scan.ListView1.Items.Count - 1).Name
     End Function
 
-    ' S6: two photos merged vertically and four horizontally each give one file.
+    ' Two photos merged vertically and four horizontally each give one file.
     <Fact>
     Public Sub MergedPhotosGiveOneFile()
         StartScan()
@@ -63,7 +63,7 @@ Public Class CaptureModeTests
         Next
     End Sub
 
-    ' S7: a shot with no card in view counts no side; then two shots give one JPEG of both sides,
+    ' A shot with no card in view counts no side; then two shots give one JPEG of both sides,
     ' shown in IdCardDlg, and printed once.
     <Fact>
     Public Sub IdCardSidesAreStackedAndPrinted()
@@ -93,7 +93,7 @@ Public Class CaptureModeTests
         scan.isPrintIdCardImage = False
     End Sub
 
-    ' S8: document mode saves the cropped, straightened page; copy mode also prints it once.
+    ' Document mode saves the cropped, straightened page; copy mode also prints it once.
     <Fact>
     Public Sub DocumentAndCopyModes()
         StartScan()
@@ -110,7 +110,7 @@ Public Class CaptureModeTests
         Assert.Equal(printed + 1, PrintedFiles())
     End Sub
 
-    ' S9: a single PDF has one page; three multi-PDF shots and finish give three pages; with
+    ' A single PDF has one page; three multi-PDF shots and finish give three pages; with
     ' encryption on the PDF needs the typed password.
     <Fact>
     Public Sub SingleMultiAndEncryptedPdf()
@@ -131,7 +131,7 @@ Public Class CaptureModeTests
         scan.CheckBoxPDF加密.Checked = False
     End Sub
 
-    ' S10: barcode mode names the file after the barcode, a repeat gets _1, and a page without
+    ' Barcode mode names the file after the barcode, a repeat gets _1, and a page without
     ' one gets the time to the millisecond.
     <Fact>
     Public Sub BarcodeModeNamesFilesAfterTheBarcode()
@@ -161,7 +161,7 @@ Public Class CaptureModeTests
         Assert.Equal("", scan.GetBarCode(Field("bufo"), 16, 16))
     End Sub
 
-    ' S11: with QR on, the qr window shows the code's text and the desktop file gains it.
+    ' With QR on, the qr window shows the code's text and the desktop file gains it.
     <Fact>
     Public Sub QrCodeIsShownAndKept()
         Using code = ToolImage("qrencode", "-s 8 你好，二维码")
@@ -196,7 +196,7 @@ Public Class CaptureModeTests
                End Sub
     End Function
 
-    ' S12: with the direction check on, a page turned 90 degrees is saved upright (the page fills
+    ' With the direction check on, a page turned 90 degrees is saved upright (the page fills
     ' the view: Tesseract's orientation detection gives up on a page surrounded by dark desk).
     <Fact>
     Public Sub TurnedPageIsSavedUpright()
@@ -211,7 +211,7 @@ Public Class CaptureModeTests
         scan.CheckBoxDir.Checked = False
     End Sub
 
-    ' S8 and S12: document mode turns an upside-down page upright: its lines, at the top of the
+    ' Document mode turns an upside-down page upright: its lines, at the top of the
     ' page, end up in the top half.
     <Fact>
     Public Sub DocumentModeTurnsAnUpsideDownPage()
@@ -224,7 +224,7 @@ Public Class CaptureModeTests
         End Using
     End Sub
 
-    ' S9: each finished multi-page PDF advances the counter, so two of them and a single PDF give
+    ' Each finished multi-page PDF advances the counter, so two of them and a single PDF give
     ' three files.
     <Fact>
     Public Sub EachMultiPagePdfGetsItsOwnFile()
@@ -238,7 +238,7 @@ Public Class CaptureModeTests
         Assert.Equal(3, Directory.GetFiles(folder, "*.pdf").Length)
     End Sub
 
-    ' S13: the watermark set in the WaterMark window is drawn in its colour at the place its
+    ' The watermark set in the WaterMark window is drawn in its colour at the place its
     ' offsets give, and not without it.
     <Fact>
     Public Sub WatermarkIsDrawnWhereItsOffsetsSay()

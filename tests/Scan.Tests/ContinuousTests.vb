@@ -18,7 +18,7 @@ Public Class ContinuousTests
         Return Directory.GetFiles(folder).Length
     End Function
 
-    ' S14: a page lying still gives one photo, a new page that lies still a second one, nothing
+    ' A page lying still gives one photo, a new page that lies still a second one, nothing
     ' while paused, and stop resets the count; closing gives the main window's controls back.
     <Fact>
     Public Sub SmartShootingTakesOnePhotoPerNewPage()
@@ -48,7 +48,7 @@ Public Class ContinuousTests
         Assert.True(scan.Button主头拍照.Enabled)
     End Sub
 
-    ' S14 then S2: the frame smart shooting keeps leaves the photo buffer its size, so a photo at
+    ' The frame smart shooting keeps leaves the photo buffer its size, so a photo at
     ' the largest resolution follows.
     <Fact>
     Public Sub PhotoAfterSmartShootingFrame()
@@ -63,7 +63,7 @@ Public Class ContinuousTests
         Assert.Equal(New Size(2000, 1600), Image.FromFile(TakePhoto()).Size)
     End Sub
 
-    ' S15: timed shooting of 3 saves 3 photos and stops its timer; a second run of 2 follows.
+    ' Timed shooting of 3 saves 3 photos and stops its timer; a second run of 2 follows.
     <Fact>
     Public Sub TimedShootingTakesTheCount()
         StartScan()
@@ -84,7 +84,7 @@ Public Class ContinuousTests
         Assert.True(scan.Button主头拍照.Enabled)
     End Sub
 
-    ' S16: the second camera opens at its smallest size of at most 640 x 480, draws in Panel10,
+    ' The second camera opens at its smallest size of at most 640 x 480, draws in Panel10,
     ' takes its own photo, reopens at another size, shows its settings, is merged into the main
     ' photo where it is shown, and closes.
     <Fact>

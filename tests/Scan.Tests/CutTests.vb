@@ -10,7 +10,7 @@ Public Class CutTests
         Environment.SetEnvironmentVariable("CAMAPI_IMAGE", Nothing)
     End Sub
 
-    ' S3: with deskew on the preview outlines the page and the photo is the straightened page at
+    ' With deskew on the preview outlines the page and the photo is the straightened page at
     ' the page's size.
     <Fact>
     Public Sub DeskewSavesTheStraightenedPage()
@@ -27,7 +27,7 @@ Public Class CutTests
         scan.CheckBox自动纠偏.Checked = False
     End Sub
 
-    ' S3: with several pages on, each page of a two-page view gives its own file, the first is
+    ' With several pages on, each page of a two-page view gives its own file, the first is
     ' merged in merge mode, and both join a multi-page PDF.
     <Fact>
     Public Sub SeveralPagesGiveOneFileEach()
@@ -82,7 +82,7 @@ Public Class CutTests
         Return False
     End Function
 
-    ' S5: a box drawn in crop mode is kept, moved and resized by its handles, and the photo saves
+    ' A box drawn in crop mode is kept, moved and resized by its handles, and the photo saves
     ' exactly that area of the frame.
     <Fact>
     Public Sub CropBoxIsDrawnMovedResizedAndSaved()

@@ -19,7 +19,7 @@ Public Class ListTests
         Next
     End Sub
 
-    ' S20: each menu entry acts on the listed file.
+    ' Each menu entry acts on the listed file.
     <Fact>
     Public Sub MenuEntriesActOnTheListedFiles()
         StartScan()
@@ -82,7 +82,7 @@ Public Class ListTests
         Assert.Equal(1, scan.ImageList1.Images.Count)
     End Sub
 
-    ' S20: after a delete each remaining photo keeps its own thumbnail.
+    ' After a delete each remaining photo keeps its own thumbnail.
     <Fact>
     Public Sub DeleteKeepsEachThumbnail()
         StartScan()
@@ -109,7 +109,7 @@ Public Class ListTests
         Return files
     End Function
 
-    ' S21: loaded pictures are listed; the PDF export takes the BMPs, PNG and TIFF (not the GIF) as
+    ' Loaded pictures are listed; the PDF export takes the BMPs, PNG and TIFF (not the GIF) as
     ' one PDF and, without 保留素材, deletes and unlists the selection; the TIFF export writes the
     ' TIFF and opens it, and says so when it fails (libgdiplus cannot add frames: SaveAdd is not
     ' implemented, so a TIFF of several pictures fails here).
@@ -167,7 +167,7 @@ Public Class ListTests
         scan.Dispose()
     End Sub
 
-    ' S19: a chosen folder becomes the save folder, empties the list, takes the next photo and
+    ' A chosen folder becomes the save folder, empties the list, takes the next photo and
     ' is still the save folder after a restart.
     <Fact>
     Public Sub BrowsedFolderIsKept()

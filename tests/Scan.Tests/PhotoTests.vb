@@ -3,7 +3,7 @@ Imports System.Drawing.Imaging
 Public Class PhotoTests
     Inherits ScanHost
 
-    ' S2: the photo is saved in each file type at the frame's size and listed by its path
+    ' The photo is saved in each file type at the frame's size and listed by its path
     ' (libgdiplus keeps no resolution in the files it writes, so the DPI is not checked).
     <Fact>
     Public Sub PhotoIsSavedInEachFileType()
@@ -46,7 +46,7 @@ Public Class PhotoTests
         scan.CheckBoxSound.Checked = False
     End Sub
 
-    ' S2 and S21: a grey TIFF photo and the TIFF export of an 8-bit picture open and show the
+    ' A grey TIFF photo and the TIFF export of an 8-bit picture open and show the
     ' picture (libgdiplus cannot write an 8-bit indexed TIFF).
     <Fact>
     Public Sub EightBitPicturesGiveReadableTiffs()
@@ -70,7 +70,7 @@ Public Class PhotoTests
         End Using
     End Sub
 
-    ' S2: grey gives an 8-bit grey image, black-and-white only 0 and 255, and background removal
+    ' Grey gives an 8-bit grey image, black-and-white only 0 and 255, and background removal
     ' turns the page's background white.
     <Fact>
     Public Sub ColourModesAndBackgroundRemoval()
@@ -105,7 +105,7 @@ Public Class PhotoTests
         scan.ComboBox颜色格式.SelectedIndex = 0
     End Sub
 
-    ' S2: naming by prefix and counter, by time, and by a typed name (the time after Cancel).
+    ' Naming by prefix and counter, by time, and by a typed name (the time after Cancel).
     <Fact>
     Public Sub PhotosAreNamedByTheChosenRule()
         StartScan()
@@ -127,7 +127,7 @@ Public Class PhotoTests
         scan.TextBox命名.Text = "IMG"
     End Sub
 
-    ' S2: a typed name that FindChar flags is refused with a message and asked for again; at each
+    ' A typed name that FindChar flags is refused with a message and asked for again; at each
     ' showing, and back from the message, the focus is in the text box with the name selected.
     <Fact>
     Public Sub TypedNameIsCheckedAndAskedAgain()

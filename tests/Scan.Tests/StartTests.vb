@@ -12,7 +12,7 @@ Public Class StartTests
         Environment.SetEnvironmentVariable("CAMAPI_LOG", Nothing)
     End Sub
 
-    ' S1: the main camera opens at the largest size, its frames reach the panel, the INI file
+    ' The main camera opens at the largest size, its frames reach the panel, the INI file
     ' gets the defaults and the registry the save folder.
     <Fact>
     Public Sub StartShowsTheMainCameraLive()
@@ -28,7 +28,7 @@ Public Class StartTests
         Assert.True(Directory.Exists(scan.TextBox文件目录.Text))
     End Sub
 
-    ' S1: without a supported camera Scan says so and closes.
+    ' Without a supported camera Scan says so and closes.
     <Theory>
     <InlineData("CAMAPI_COUNT", "0")>
     <InlineData("CAMAPI_PID", "12345678")>
@@ -53,7 +53,7 @@ Public Class StartTests
         Assert.Contains("未发现合适的摄像头", message)
     End Sub
 
-    ' S4: zoom, actual size and fit change the scale and the start offsets as their code says.
+    ' Zoom, actual size and fit change the scale and the start offsets as their code says.
     <Fact>
     Public Sub ZoomButtonsChangeTheScale()
         StartScan()
@@ -73,7 +73,7 @@ Public Class StartTests
         Assert.Equal(fit + 2, CInt(Field("放大倍数")))
     End Sub
 
-    ' S4 and S19: a turn to the right is kept in RotateDir across a restart.
+    ' A turn to the right is kept in RotateDir across a restart.
     <Fact>
     Public Sub RotationIsKeptAcrossARestart()
         StartScan()
@@ -105,7 +105,7 @@ Public Class StartTests
         Return New Size(attributes(2), attributes(3))
     End Function
 
-    ' S4: fullscreen hides the side panels and its window covers the screen; leaving it restores
+    ' Fullscreen hides the side panels and its window covers the screen; leaving it restores
     ' the window's bounds and size, and the fullscreen toolbar is not left showing.
     <Fact>
     Public Sub FullscreenAndBack()
@@ -125,7 +125,7 @@ Public Class StartTests
         Assert.False(scan.Panel8.Visible)
     End Sub
 
-    ' S17: another resolution or another camera reopens the main camera on it.
+    ' Another resolution or another camera reopens the main camera on it.
     <Fact>
     Public Sub ChoosingResolutionOrCameraReopens()
         StartScan()
@@ -144,7 +144,7 @@ Public Class StartTests
         Assert.True(WaitFor(Function() CInt(Field("ImgWidth")) = 1600 AndAlso Not scan.Timer2切换.Enabled))
     End Sub
 
-    ' S18: brightness and exposure reach the camera and its frames; the default button resets.
+    ' Brightness and exposure reach the camera and its frames; the default button resets.
     <Fact>
     Public Sub BrightnessAndExposureReachTheCamera()
         StartScan()
@@ -175,7 +175,7 @@ Public Class StartTests
         Return CType(Field("bm"), Bitmap).GetPixel(5, 5).R
     End Function
 
-    ' S19: settings changed in one run are there in the next; S18: so are the brightness and
+    ' Settings changed in one run are there in the next, and so are the brightness and
     ' manual exposure, and without a saved exposure the manual one starts at its minimum + 2.
     <Fact>
     Public Sub SettingsSurviveARestart()
@@ -206,7 +206,7 @@ Public Class StartTests
         scan.RadioButton1.Checked = True
     End Sub
 
-    ' S22: the focus button sends one focus request to the camera.
+    ' The focus button sends one focus request to the camera.
     <Fact>
     Public Sub FocusButtonAsksTheCameraOnce()
         StartScan()
@@ -219,7 +219,7 @@ Public Class StartTests
         Assert.True(WaitFor(Function() Field("bm") IsNot frame))
     End Sub
 
-    ' S23: closing releases the cameras in the timer's steps and writes the settings.
+    ' Closing releases the cameras in the timer's steps and writes the settings.
     <Fact>
     Public Sub ClosingReleasesTheCameraAndSaves()
         StartScan()
