@@ -1,4 +1,3 @@
-Imports Aspose.BarCode
 Partial Public Class Scan
     Inherits System.Windows.Forms.Form
     ''' <summary>

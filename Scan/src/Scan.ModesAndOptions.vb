@@ -5,15 +5,10 @@ Imports System.Drawing.Printing
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports System.Threading
 Imports System.Drawing.Drawing2D
-Imports Aspose.BarCode
 Imports System.Windows.Forms
 Imports org.pdfbox
-Imports org.pdfbox.exceptions
 Imports org.pdfbox.pdmodel
 Imports org.pdfbox.pdmodel.encryption
-Imports org.pdfbox.cos
-Imports org.pdfbox.pdmodel.font
-Imports org.pdfbox.util
 
 Partial Public Class Scan
     Inherits System.Windows.Forms.Form

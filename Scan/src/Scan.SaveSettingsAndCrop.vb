@@ -7,7 +7,6 @@ Imports System.Drawing.Printing
 Imports System.Management
 Imports System.Text
 Imports System.Net.Sockets
-Imports NTSocket
 Imports System.IO.Ports
 Imports System.Drawing
 Imports System.Drawing.Imaging

@@ -2,8 +2,6 @@ Option Strict Off
 Option Explicit On
 Imports System.Windows.Forms
 Imports System.Drawing.Imaging
-Imports scan.Interop.CameraCapture
-Imports Aspose.BarCode
 Imports System.Runtime.InteropServices
 
 Imports System.Media

@@ -1,7 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports System.IO
 Imports System.Drawing.Imaging
-Imports Aspose.BarCode
 
 Partial Public Class Scan
     Inherits System.Windows.Forms.Form

@@ -1,11 +1,9 @@
 Imports System.Drawing.Printing
-Imports PdfEnc
 Imports System.Runtime.InteropServices
 Imports System.Runtime.InteropServices.Marshal
 Imports System.IO.Ports
 Imports System.Text
 Imports System.Threading
-Imports Aspose.BarCode
 Imports System.Drawing.Imaging
 
 Partial Public Class Scan
