@@ -11,7 +11,6 @@ Partial Public Class Scan
             CheckBox打开副摄像头.Enabled = True
             Dim i, j As Integer
             Dim str As String
-            Dim buf(7) As Byte
             Dim byName(2048) As Byte
             For i = 0 To count - 1
                 CAMAPI_CameraName(i, byName, 2048)
@@ -20,8 +19,8 @@ Partial Public Class Scan
                 ComboBox副摄像头.Items.Add(str)
             Next
             ' Keeps the second-camera combo handlers from reacting while the lists and indexes are
-            ' set here. They are turned back on at label 2, or before the jump when the open
-            ' fails.
+            ' set here. They are turned back on after the open, or before the return when the
+            ' open fails.
             iscomboboxchang2 = False
             ' With two or more cameras, the second camera starts on an index other than the main
             ' camera's: 1 when the main is 0, otherwise 0. With one camera, both share index 0.
@@ -103,18 +102,16 @@ Partial Public Class Scan
                     ' attempted.
                     CheckBox打开副摄像头.Checked = False
                     MsgBox("打开副头失败!")
-                    GoTo 1
+                    Exit Sub
                 End If
             Catch ex As Exception
                 ' An exception from OpenCamera2 leaves isOpenSecCam False but still turns the
                 ' combo handlers back on.
-                GoTo 2
             End Try
-2:          iscomboboxchang2 = True
+            iscomboboxchang2 = True
         Else
             CheckBox打开副摄像头.Enabled = False
         End If
-1:
     End Sub
     Private Sub CheckBox打开副摄像头_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox打开副摄像头.CheckedChanged
         If CheckBox打开副摄像头.Checked = True Then
@@ -138,8 +135,8 @@ Partial Public Class Scan
                 ' Panel10 uses the same factor so both pictures share one scale. For example, a
                 ' 3264*2448 main camera in an 816*600 panel gives 4.0 and 4.08, so the factor is
                 ' 4.08, and a 640*480 second camera is shown at 157*118.
-                Dim heightRate As Double = CDbl(myMainCam.height) / CDbl(Panel11.Height)
-                Dim widthRate As Double = CDbl(myMainCam.width) / CDbl(Panel11.Width)
+                Dim heightRate As Double = myMainCam.height / Panel11.Height
+                Dim widthRate As Double = myMainCam.width / Panel11.Width
                 If heightRate < widthRate Then
                     heightRate = widthRate
                 End If
@@ -291,7 +288,7 @@ Partial Public Class Scan
             ' it is wrapped. The stride passed is the width, so GDI+ needs the width to be a
             ' multiple of 4.
             toGray8Bit(secBuf, mySecCam.width, mySecCam.height)
-            Dim bmp256 As New Bitmap(mySecCam.width, mySecCam.height, mySecCam.width, PixelFormat.Format8bppIndexed, CType(getptr(secBuf), IntPtr))
+            Dim bmp256 As New Bitmap(mySecCam.width, mySecCam.height, mySecCam.width, PixelFormat.Format8bppIndexed, getptr(secBuf))
             bmp256.Palette = GetPalette()
             bmp = CType(bmp256.Clone, Bitmap)
             bmp256.Dispose()
@@ -304,7 +301,7 @@ Partial Public Class Scan
 
             toBlackWhite8Bit(secBuf, mySecCam.width, mySecCam.height, thresh)
 
-            Dim bmp1 As New Bitmap(mySecCam.width, mySecCam.height, mySecCam.width, PixelFormat.Format8bppIndexed, CType(getptr(secBuf), IntPtr))
+            Dim bmp1 As New Bitmap(mySecCam.width, mySecCam.height, mySecCam.width, PixelFormat.Format8bppIndexed, getptr(secBuf))
             bmp1.Palette = GetPalette()
             bmp = CType(bmp1.Clone, Bitmap)
             bmp1.Dispose()
@@ -359,19 +356,19 @@ Partial Public Class Scan
                 Dim type As String = ".jpg"
                 picstr = picstr + type
                 strdest = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + picstr
-                bmp.SetResolution(CType(h_dpi, Single), CType(h_dpi, Single))
+                bmp.SetResolution(h_dpi, h_dpi)
                 bmp.Save(strdest, ImageFormat.Jpeg)
             ElseIf ComboBox文件类型.SelectedIndex = 0 Then
                 Dim type As String = ".bmp"
                 picstr = picstr + type
                 strdest = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + picstr
-                bmp.SetResolution(CType(h_dpi, Single), CType(h_dpi, Single))
+                bmp.SetResolution(h_dpi, h_dpi)
                 bmp.Save(strdest, ImageFormat.Bmp)
             ElseIf ComboBox文件类型.SelectedIndex = 2 Then
                 Dim type As String = ".tif"
                 picstr = picstr + type
                 strdest = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + picstr
-                bmp.SetResolution(CType(h_dpi, Single), CType(h_dpi, Single))
+                bmp.SetResolution(h_dpi, h_dpi)
                 bmp.Save(strdest, ImageFormat.Tiff)
             ElseIf ComboBox文件类型.SelectedIndex = 3 Then
                 Dim type As String = ".pdf"
@@ -383,18 +380,18 @@ Partial Public Class Scan
                 Dim type As String = ".png"
                 picstr = picstr + type
                 strdest = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + picstr
-                bmp.SetResolution(CType(h_dpi, Single), CType(h_dpi, Single))
+                bmp.SetResolution(h_dpi, h_dpi)
                 bmp.Save(strdest, ImageFormat.Png)
             ElseIf ComboBox文件类型.SelectedIndex = 5 Then
                 Dim type As String = ".gif"
                 picstr = picstr + type
                 strdest = TextBox文件目录.Text + IO.Path.DirectorySeparatorChar + picstr
-                bmp.SetResolution(CType(h_dpi, Single), CType(h_dpi, Single))
+                bmp.SetResolution(h_dpi, h_dpi)
                 bmp.Save(strdest, ImageFormat.Gif)
             End If
             Try
                 Dim pp As Bitmap = GenThumbnail(bmp)
-                Me.ImageList1.Images.Add(CType(pp, Image))
+                Me.ImageList1.Images.Add(pp)
                 ' The new image's index equals the item count before the add, which holds only
                 ' while ImageList1 and ListView1 grow together. Each item's Name keeps the full
                 ' file path.
@@ -425,8 +422,8 @@ Partial Public Class Scan
                 rel = OpenCamera2(mySecCam.id, mySecCam.videoMode, mySecCam.width, mySecCam.height)
                 If rel = 0 Then
                     isOpenSecCam = True
-                    Dim heightRate As Double = CDbl(myMainCam.height) / CDbl(Panel11.Height)
-                    Dim widthRate As Double = CDbl(myMainCam.width) / CDbl(Panel11.Width)
+                    Dim heightRate As Double = myMainCam.height / Panel11.Height
+                    Dim widthRate As Double = myMainCam.width / Panel11.Width
                     If heightRate < widthRate Then
                         heightRate = widthRate
                     End If
@@ -454,13 +451,11 @@ Partial Public Class Scan
                 End If
             Catch ex As Exception
                 ' After an exception the timer keeps running, and the next tick ends the cycle.
-                GoTo 1
             End Try
         ElseIf changcount2 = 3 Then
             Timer3切换.Enabled = False
             changcount2 = 0
         End If
-1:
         Panel10.Invalidate()
     End Sub
     ''' <summary>
@@ -570,22 +565,18 @@ Partial Public Class Scan
                 Else
                     isChangeMainCam = False
                     isChangePix = False
-                    isChangeMainCam = False
                 End If
             Catch ex As Exception
-                GoTo 1
             End Try
         ElseIf changcount = 3 Then
             Timer2切换.Enabled = False
             changcount = 0
         End If
-1:
     End Sub
     Public Sub CheckPix_ChangeMainCam()
         Dim i, j, count As Integer
         count = CAMAPI_CameraCount()
         If count > 0 Then
-            Dim prive As Integer = myMainCam.id
             myMainCam.id = ComboBox主摄像头.SelectedIndex
             myMainCam.supportMode = GetCamFormat(myMainCam.id)
             Dim mode As Integer = 1
@@ -674,10 +665,8 @@ Partial Public Class Scan
             Else
                 isChangeMainCam = False
                 isChangePix = False
-                isChangeMainCam = False
             End If
         Catch ex As Exception
-            Exit Sub
         End Try
     End Sub
     Private Sub ComboBox主摄像头_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox主摄像头.SelectedIndexChanged
@@ -739,8 +728,8 @@ Partial Public Class Scan
         ' goflag2 stays False while Panel10 is resized and moved below.
         goflag2 = False
         '''''''''''''''副头
-        Dim heightRate As Double = CDbl(myMainCam.height) / CDbl(Panel11.Height)
-        Dim widthRate As Double = CDbl(myMainCam.width) / CDbl(Panel11.Width)
+        Dim heightRate As Double = myMainCam.height / Panel11.Height
+        Dim widthRate As Double = myMainCam.width / Panel11.Width
         If heightRate < widthRate Then
             heightRate = widthRate
         End If
@@ -830,7 +819,7 @@ Partial Public Class Scan
         Return supportMode
     End Function
     Private Function GetCamPixWidths(ByVal id As Integer, ByVal format As Integer) As Integer()
-        Dim formatCount, i, j As Integer
+        Dim formatCount, i As Integer
         Dim colorBytes(1023) As Byte
         Dim formatColorCount(1023) As Integer
         formatCount = CAM_EnumFormat(id, formatColorCount, colorBytes)

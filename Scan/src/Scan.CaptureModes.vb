@@ -60,9 +60,7 @@ Partial Public Class Scan
             ' The background is removed in mainBuf itself, so this must come before the Bitmap
             ' that reads the buffer.
             DelBackColor2(mainBuf, 图片宽度, 图片高度) '去背景，不进行颜色黑白处理
-            ' The stride 图片宽度 * 3 must be a multiple of 4 for GDI+, and mainBuf must hold 图片宽度 *
-            ' 图片高度 * 3 bytes. A Bitmap built on a pointer reads that memory in place, so mainBuf
-            ' must stay unchanged until CAM1_img is disposed.
+            ' mainBuf must hold 图片宽度 * 图片高度 * 3 bytes, which CAM1_img copies.
             CAM1_img = CopyBitmap24(图片宽度, 图片高度, 图片宽度 * 3, Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
             If GetBmp IsNot Nothing Then
                 GetBmp.Dispose()
@@ -212,9 +210,8 @@ Partial Public Class Scan
                 proc_sub_rect.Dispose()
                 proc_rotate_rect.Dispose()
             End If
-            ' &H27 is 39, so this clears pVal(0) to pVal(39), and pVal must have at least 40
-            ' elements.
-            For i = 0 To &H27
+            ' This clears pVal(0) to pVal(39), all 40 entries.
+            For i = 0 To 39
                 pVal(i) = 0
             Next i
             CAM1_img.Dispose()
@@ -354,7 +351,7 @@ Partial Public Class Scan
                 proc_sub_rect.Dispose()
                 proc_rotate_rect.Dispose()
             End If
-            For i = 0 To &H27
+            For i = 0 To 39
                 pVal(i) = 0
             Next i
             ' This dispose sits outside the size checks, so CAM1_img is released on every path
@@ -467,7 +464,7 @@ Partial Public Class Scan
             End If
 
 
-            For i = 0 To &H27
+            For i = 0 To 39
                 pVal(i) = 0
             Next i
             CAM1_img.Dispose()
@@ -542,7 +539,7 @@ Partial Public Class Scan
                 proc_sub_rect.Dispose()
                 proc_rotate_rect.Dispose()
             End If
-            For i = 0 To &H27
+            For i = 0 To 39
                 pVal(i) = 0
             Next i
             CAM1_img.Dispose()
@@ -655,7 +652,7 @@ Partial Public Class Scan
             End If
 
 
-            For i = 0 To &H27
+            For i = 0 To 39
                 pVal(i) = 0
             Next i
             CAM1_img.Dispose()

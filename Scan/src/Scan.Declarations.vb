@@ -61,7 +61,6 @@ Partial Public Class Scan
 #Region "状态"
     Public mWaterMark As Mywatermark
     Dim ConfigTwo As configObject
-    Dim xxptr As IntPtr
     Dim mImgWidth(), mImgHeight(), sImgWidth(), sImgHeight() As Integer
     Dim pdfPathList As New List(Of String)
     Dim tifPathList As New List(Of String)
@@ -111,7 +110,7 @@ Partial Public Class Scan
     Public thePdfCount As Integer
     Public multiPDFpath As String
     Dim CharIsNormal As Boolean = True
-    Dim renameFolder, oldFilenName, newFilenName As String
+    Dim renameFolder, oldFileName, newFileName As String
     Dim mIndex As Integer
     Dim iscomboboxchang2, isComboboxchange1, isChangeMainCam, isChangePix As Boolean
     Dim pSelecteIndex, allCamCount As Integer
@@ -185,14 +184,14 @@ Partial Public Class Scan
         x = x / 4
         y = y / 4
         If isDragRcDraw Then
-            Dim mx As Integer = x - Drag_X
-            Dim my As Integer = y - Drag_Y
-            If dragResize = 9 Or dragResize = 6 Or dragResize = 7 Or dragResize = 8 Then RcDraw.X += mx
-            If dragResize = 9 Or dragResize = 1 Or dragResize = 2 Or dragResize = 8 Then RcDraw.Y += my
-            If dragResize = 2 Or dragResize = 3 Or dragResize = 4 Then RcDraw.Width += mx
-            If dragResize = 6 Or dragResize = 7 Or dragResize = 8 Then RcDraw.Width -= mx
-            If dragResize = 4 Or dragResize = 5 Or dragResize = 6 Then RcDraw.Height += my
-            If dragResize = 1 Or dragResize = 2 Or dragResize = 8 Then RcDraw.Height -= my
+            Dim moveX As Integer = x - Drag_X
+            Dim moveY As Integer = y - Drag_Y
+            If dragResize = 9 Or dragResize = 6 Or dragResize = 7 Or dragResize = 8 Then RcDraw.X += moveX
+            If dragResize = 9 Or dragResize = 1 Or dragResize = 2 Or dragResize = 8 Then RcDraw.Y += moveY
+            If dragResize = 2 Or dragResize = 3 Or dragResize = 4 Then RcDraw.Width += moveX
+            If dragResize = 6 Or dragResize = 7 Or dragResize = 8 Then RcDraw.Width -= moveX
+            If dragResize = 4 Or dragResize = 5 Or dragResize = 6 Then RcDraw.Height += moveY
+            If dragResize = 1 Or dragResize = 2 Or dragResize = 8 Then RcDraw.Height -= moveY
             Drag_X = x
             Drag_Y = y
             point1_rec = RcDraw.Location

@@ -220,7 +220,7 @@ Partial Public Class Scan
         mIndex = ListView1.SelectedItems(0).Index
 
         For Each oItem As ListViewItem In ListView1.SelectedItems
-            oldFilenName = oItem.Text
+            oldFileName = oItem.Text
             FileName = oItem.Name
             nIndex = FileName.LastIndexOf(IO.Path.DirectorySeparatorChar)
             ' The folder keeps its trailing backslash, so "D:\scan\a.jpg" gives "D:\scan\". With
@@ -238,29 +238,29 @@ Partial Public Class Scan
 
     Private Sub ListView1_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.LabelEditEventArgs) Handles ListView1.AfterLabelEdit
         ListView1.LabelEdit = False
-        newFilenName = e.Label
+        newFileName = e.Label
         ' Label is Nothing when the edit was cancelled.
-        If newFilenName Is Nothing Then
+        If newFileName Is Nothing Then
             Exit Sub
         End If
         ' Any of these characters rejects the name. No rename happens, and the label is reverted
         ' in ListView1_MouseMove.
-        If InStr(newFilenName, "?") > 0 Or InStr(newFilenName, "\") > 0 Or InStr(newFilenName, "/") > 0 Or InStr(newFilenName, "*") > 0 _
-            Or InStr(newFilenName, "|") > 0 Or InStr(newFilenName, "<") > 0 Or InStr(newFilenName, ">") > 0 Or InStr(newFilenName, ":") > 0 Then
+        If InStr(newFileName, "?") > 0 Or InStr(newFileName, "\") > 0 Or InStr(newFileName, "/") > 0 Or InStr(newFileName, "*") > 0 _
+            Or InStr(newFileName, "|") > 0 Or InStr(newFileName, "<") > 0 Or InStr(newFileName, ">") > 0 Or InStr(newFileName, ":") > 0 Then
             CharIsNormal = False
         End If
 
         If CharIsNormal = True Then
             ' The name is also marked rejected here, so the list label returns to the old name.
-            If File.Exists(renameFolder & newFilenName) Then
+            If File.Exists(renameFolder & newFileName) Then
                 MsgBox("文件已存在，请重新命名")
                 CharIsNormal = False
                 Exit Sub
             Else
-                FileSystem.Rename(renameFolder & oldFilenName, renameFolder & newFilenName)
+                FileSystem.Rename(renameFolder & oldFileName, renameFolder & newFileName)
                 ' The item's Name holds the full path used by open, delete and print, so it must
                 ' follow the new file name. The edit has already set Text.
-                ListView1.Items(mIndex).Name = renameFolder & newFilenName
+                ListView1.Items(mIndex).Name = renameFolder & newFileName
             End If
         End If
 
@@ -274,7 +274,7 @@ Partial Public Class Scan
     Private Sub ListView1_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView1.MouseMove
 
         If CharIsNormal = False Then
-            ListView1.Items(mIndex).Text = oldFilenName
+            ListView1.Items(mIndex).Text = oldFileName
             CharIsNormal = True
         End If
     End Sub
@@ -309,12 +309,12 @@ Partial Public Class Scan
         For Each oItem As ListViewItem In ListView1.SelectedItems
             myString = oItem.Name
             PrintDocument1.DocumentName = myString
-            Dim filePath As String
+            Dim extension As String
             ' The file type is judged by the last three letters of the display name, and one PDF
             ' in the selection cancels the whole print.
-            filePath = Microsoft.VisualBasic.Right(oItem.Text, 3)
-            filePath = filePath.ToLower
-            If filePath = "pdf" Then
+            extension = Microsoft.VisualBasic.Right(oItem.Text, 3)
+            extension = extension.ToLower
+            If extension = "pdf" Then
                 MsgBox("暂不支持PDF文件打印")
                 Exit Sub
             End If
@@ -328,12 +328,12 @@ Partial Public Class Scan
 
     End Sub
 
+    Private printItem As Integer
     ''' <summary>
     ''' This handler has two modes. With isCopytoprint set, the single file at printpath is printed
     ''' once and the flag is cleared. Otherwise each selected file is drawn on a page of its own,
     ''' printItem counting them, and HasMorePages asks for the next.
     ''' </summary>
-    Private printItem As Integer
     Public Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
         ' Mono's print Graphics draws a picture one unit per point (1/72 inch) while this layout
         ' is in hundredths of an inch, so the pictures are scaled to match (not in a preview). The

@@ -7,7 +7,6 @@ Partial Public Class Scan
         Dim newh, neww As Integer
 
         goflag = False
-        xxptr = imgptr
         ' goflag stays False while a frame is in progress and is set True on both exits: when
         ' minimized and at the end.
         If Me.WindowState = FormWindowState.Minimized Then
@@ -56,32 +55,30 @@ Partial Public Class Scan
             neww = ImgHeight * 放大倍数 / 100
             newh = ImgWidth * 放大倍数 / 100
         End If
-        If xxptr <> 0 Then
+        If imgptr <> 0 Then
             gr_All.Clear(System.Drawing.Color.FromArgb(250, 250, 250))
-            ' jiupian runs on xxptr before any Bitmap wraps it, so everything below reads the
+            ' jiupian runs on imgptr before any Bitmap copies it, so everything below reads the
             ' buffer as it is after that call.
-            If (Config.是否纠偏 Or OtherType_AutoCut) Then jiupian(xxptr, 图片宽度, 图片高度)
+            If (Config.是否纠偏 Or OtherType_AutoCut) Then jiupian(imgptr, 图片宽度, 图片高度)
 
             ' The previous frame's bitmap is released before the next replaces it.
             If bm IsNot Nothing Then bm.Dispose()
             If (RoateCount = 0) Or (RoateCount = 2) Then
-                ' This Bitmap uses the frame memory in place without copying, so it is valid only
-                ' while xxptr's buffer is. The stride is width * 3 with no row padding, so rows
-                ' must be tightly packed. GDI+ needs the stride to be a multiple of 4. At
-                ' rotations 1 and 3 the buffer is read as ImgHeight wide, so the frame arrives
-                ' with its axes swapped.
-                bm = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                ' The bitmap is a copy of the frame. The stride is width * 3 with no row padding,
+                ' so rows must be tightly packed. At rotations 1 and 3 the buffer is read as
+                ' ImgHeight wide, so the frame arrives with its axes swapped.
+                bm = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, imgptr)
             ElseIf (RoateCount = 1) Or (RoateCount = 3) Then
-                bm = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                bm = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, imgptr)
             End If
 
             ' This is a one-shot request. mainBuf is filled before any capture handler runs, and
             ' the flag is cleared after one frame so each request sees exactly one frame.
             If OtherType_Capture Then
-                getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
+                getbuf(mainBuf, imgptr, ImgWidth, ImgHeight)
                 If mCaptureType = CaptureType.pDocument Or mCaptureType = CaptureType.pCopyImage Then Document_CopyImage_Scan()
                 If mCaptureType = CaptureType.pBarcodeRecognite Then
-                    BarCodeStr = GetBarCode(xxptr, 图片宽度, 图片高度)
+                    BarCodeStr = GetBarCode(imgptr, 图片宽度, 图片高度)
                     BarcodeRecognite_Scan()
                 End If
                 If mCaptureType = CaptureType.pSinglePDF Or mCaptureType = CaptureType.pMultiPDF Then Single_Multi_PDF_Scan()
@@ -98,29 +95,29 @@ Partial Public Class Scan
 
                     If (ComboBox主头分辨率.SelectedIndex = 0 AndAlso
                         (myMainCam.maxWidth = 3264 Or myMainCam.maxWidth = 1600)) Then
-                        getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
+                        getbuf(mainBuf, imgptr, ImgWidth, ImgHeight)
                     End If
 
-                    ' At colour index 0 without isDelBackCol, GetBmp shares the live frame memory.
+                    ' At colour index 0 without isDelBackCol, GetBmp is a copy of the live frame.
                     ' Every other combination copies the pixels into mainBuf instead.
                     If ComboBox颜色格式.SelectedIndex = 0 Then
                         If Config.isDelBackCol Then
-                            getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
+                            getbuf(mainBuf, imgptr, ImgWidth, ImgHeight)
                         Else
                             If (RoateCount = 0) Or (RoateCount = 2) Then
-                                GetBmp = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, imgptr)
                             ElseIf (RoateCount = 1) Or (RoateCount = 3) Then
-                                GetBmp = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, imgptr)
                             End If
                         End If
                     Else
-                        getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
+                        getbuf(mainBuf, imgptr, ImgWidth, ImgHeight)
                     End If
 
                     ' The barcode is read before 拍照, so BarCodeStr belongs to this frame when 拍照
                     ' runs.
                     If Config.命名方式 = 3 Then
-                        BarCodeStr = GetBarCode(xxptr, 图片宽度, 图片高度)
+                        BarCodeStr = GetBarCode(imgptr, 图片宽度, 图片高度)
                     End If
                     If isCut = False Then
                         拍照()
@@ -133,35 +130,35 @@ Partial Public Class Scan
                             myRotate = 0
                             ' The output is a fixed 3672 x 2856 image in mainBuf, with the sides
                             ' swapped at rotations 1 and 3. mainBuf must hold at least 3672 * 2856
-                            ' * 3 = 31,461,696 bytes. GetBmp then wraps mainBuf, not the live
-                            ' frame.
-                            ImageInsert(xxptr, mainBuf, 图片宽度, 图片高度, 3672, 2856)
+                            ' * 3 = 31,461,696 bytes. GetBmp is then copied from mainBuf, not from
+                            ' the live frame.
+                            ImageInsert(imgptr, mainBuf, 图片宽度, 图片高度, 3672, 2856)
                         ElseIf (RoateCount = 1) Or (RoateCount = 3) Then
                             myRotate = 1
-                            ImageInsert(xxptr, mainBuf, 图片宽度, 图片高度, 2856, 3672)
+                            ImageInsert(imgptr, mainBuf, 图片宽度, 图片高度, 2856, 3672)
                         End If
                         If (RoateCount = 0) Or (RoateCount = 2) Then
-                            GetBmp = CopyBitmap24(3672, 2856, 3672 * 3, Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), IntPtr))
+                            GetBmp = CopyBitmap24(3672, 2856, 3672 * 3, Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
                         End If
                         If (RoateCount = 1) Or (RoateCount = 3) Then
-                            GetBmp = CopyBitmap24(2856, 3672, 2856 * 3, Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), IntPtr))
+                            GetBmp = CopyBitmap24(2856, 3672, 2856 * 3, Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
                         End If
                     ElseIf ComboBox颜色格式.SelectedIndex = 0 Then
                         If Config.isDelBackCol Then
-                            getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
+                            getbuf(mainBuf, imgptr, ImgWidth, ImgHeight)
                         Else
                             If (RoateCount = 0) Or (RoateCount = 2) Then
-                                GetBmp = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, imgptr)
                             ElseIf (RoateCount = 1) Or (RoateCount = 3) Then
-                                GetBmp = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, imgptr)
                             End If
                         End If
                     Else
-                        getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
+                        getbuf(mainBuf, imgptr, ImgWidth, ImgHeight)
                     End If
 
                     If Config.命名方式 = 3 Then
-                        BarCodeStr = GetBarCode(xxptr, 图片宽度, 图片高度)
+                        BarCodeStr = GetBarCode(imgptr, 图片宽度, 图片高度)
                     End If
                     If isCut = False Then
                         拍照()
@@ -174,33 +171,33 @@ Partial Public Class Scan
                             myRotate = 0
                             ' The fixed output size is 2000 x 1600, so mainBuf must hold at least
                             ' 9,600,000 bytes.
-                            ImageInsert(xxptr, mainBuf, 图片宽度, 图片高度, 2000, 1600)
+                            ImageInsert(imgptr, mainBuf, 图片宽度, 图片高度, 2000, 1600)
                         ElseIf (RoateCount = 1) Or (RoateCount = 3) Then
                             myRotate = 1
-                            ImageInsert(xxptr, mainBuf, 图片宽度, 图片高度, 1600, 2000)
+                            ImageInsert(imgptr, mainBuf, 图片宽度, 图片高度, 1600, 2000)
                         End If
                         If (RoateCount = 0) Or (RoateCount = 2) Then
-                            GetBmp = CopyBitmap24(2000, 1600, 2000 * 3, Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), IntPtr))
+                            GetBmp = CopyBitmap24(2000, 1600, 2000 * 3, Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
                         End If
                         If (RoateCount = 1) Or (RoateCount = 3) Then
-                            GetBmp = CopyBitmap24(1600, 2000, 1600 * 3, Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), IntPtr))
+                            GetBmp = CopyBitmap24(1600, 2000, 1600 * 3, Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
                         End If
                     ElseIf ComboBox颜色格式.SelectedIndex = 0 Then
                         If Config.isDelBackCol Then
-                            getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
+                            getbuf(mainBuf, imgptr, ImgWidth, ImgHeight)
                         Else
                             If (RoateCount = 0) Or (RoateCount = 2) Then
-                                GetBmp = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, imgptr)
                             ElseIf (RoateCount = 1) Or (RoateCount = 3) Then
-                                GetBmp = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, imgptr)
                             End If
                         End If
                     Else
-                        getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
+                        getbuf(mainBuf, imgptr, ImgWidth, ImgHeight)
                     End If
 
                     If Config.命名方式 = 3 Then
-                        BarCodeStr = GetBarCode(xxptr, 图片宽度, 图片高度)
+                        BarCodeStr = GetBarCode(imgptr, 图片宽度, 图片高度)
                     End If
                     If isCut = False Then
                         拍照()
@@ -208,20 +205,20 @@ Partial Public Class Scan
                 Else
                     If ComboBox颜色格式.SelectedIndex = 0 Then
                         If Config.isDelBackCol Then
-                            getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
+                            getbuf(mainBuf, imgptr, ImgWidth, ImgHeight)
                         Else
                             If (RoateCount = 0) Or (RoateCount = 2) Then
-                                GetBmp = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, imgptr)
                             ElseIf (RoateCount = 1) Or (RoateCount = 3) Then
-                                GetBmp = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                                GetBmp = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, imgptr)
                             End If
                         End If
                     Else
-                        getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
+                        getbuf(mainBuf, imgptr, ImgWidth, ImgHeight)
                     End If
 
                     If Config.命名方式 = 3 Then
-                        BarCodeStr = GetBarCode(xxptr, 图片宽度, 图片高度)
+                        BarCodeStr = GetBarCode(imgptr, 图片宽度, 图片高度)
                     End If
                     If isCut = False Then
                         拍照()
@@ -233,18 +230,18 @@ Partial Public Class Scan
                 ' assignment made above, and AreaTakePhoto takes the place of 拍照.
                 If isCut = True Then
                     If (RoateCount = 0) Or (RoateCount = 2) Then
-                        GetBmp = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                        GetBmp = CopyBitmap24(ImgWidth, ImgHeight, ImgWidth * 3, Imaging.PixelFormat.Format24bppRgb, imgptr)
                     ElseIf (RoateCount = 1) Or (RoateCount = 3) Then
-                        GetBmp = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, xxptr)
+                        GetBmp = CopyBitmap24(ImgHeight, ImgWidth, ImgHeight * 3, Imaging.PixelFormat.Format24bppRgb, imgptr)
                     End If
                     If ComboBox颜色格式.SelectedIndex <> 0 Then
-                        getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
+                        getbuf(mainBuf, imgptr, ImgWidth, ImgHeight)
                     End If
                     If (ComboBox颜色格式.SelectedIndex = 0) And Config.isDelBackCol = True Then
-                        getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
+                        getbuf(mainBuf, imgptr, ImgWidth, ImgHeight)
                     End If
                     If Config.命名方式 = 3 Then
-                        BarCodeStr = GetBarCode(xxptr, 图片宽度, 图片高度)
+                        BarCodeStr = GetBarCode(imgptr, 图片宽度, 图片高度)
                     End If
                     AreaTakePhoto()
                 End If
@@ -252,7 +249,7 @@ Partial Public Class Scan
             If startWiseShoot = True Then
                 ' mainBuf already holds at least ImgWidth * ImgHeight * 3 bytes from the camera
                 ' open (sized for the largest capture), so it is not shrunk here.
-                getbuf(mainBuf, xxptr, ImgWidth, ImgHeight)
+                getbuf(mainBuf, imgptr, ImgWidth, ImgHeight)
                 startWiseShoot = False
             End If
             If Not (bm Is Nothing) Then
@@ -300,7 +297,7 @@ Partial Public Class Scan
         End If
         ' In crop mode bm_缓存 is drawn at a quarter of image-pixel scale: the source offsets and
         ' size are divided by 4, the same factor the mouse handlers apply after 坐标变换. This runs
-        ' even when xxptr is 0.
+        ' even when imgptr is 0.
         If isCut Then gr_All.DrawImage(bm_缓存, New Rectangle(newx1, newy1, neww, newh), New Rectangle(newx2 / 4, newy2 / 4, 图片宽度 / 4, 图片高度 / 4), GraphicsUnit.Pixel)
 
         ' The temporary text stays on screen for 3000 ms, measured by GetTickCount, after 临时文字时间
@@ -560,7 +557,7 @@ Partial Public Class Scan
     Private Sub 坐标变换(ByRef x As Integer, ByRef y As Integer, ByVal 方向 As Integer)
         ' Any 方向 other than 0 to 3 leaves x and y unchanged.
         If (方向 = 0 Or 方向 = 2) Then
-            Dim oldx, oldy, newImgWeig, newImgHeig, newx2, newy2 As Integer
+            Dim oldx, oldy, newImgWidth, newImgHeight, newx2, newy2 As Integer
             If 图片起始X < 0 Then
                 newx2 = 0 - 图片起始X
             Else
@@ -573,13 +570,13 @@ Partial Public Class Scan
             End If
             ' 放大倍数 must keep this value above 0. A 0 divisor gives an infinite or NaN Double, and
             ' storing that in oldx throws OverflowException.
-            newImgWeig = ImgWidth * 放大倍数 / 100
-            newImgHeig = ImgHeight * 放大倍数 / 100
+            newImgWidth = ImgWidth * 放大倍数 / 100
+            newImgHeight = ImgHeight * 放大倍数 / 100
             ' This is the inverse of the DrawImage mapping in 主头处理. With 放大倍数 200, ImgWidth 1600
             ' and 图片起始X -100, panel x 500 maps to (500 - 100) * 1600 / 3200 = 200. With 图片起始X 300,
             ' newx2 is -600 and x 500 maps to 550, which is 300 + 500 / 2.
-            oldx = ((x - newx2) * ImgWidth) / newImgWeig
-            oldy = ((y - newy2) * ImgHeight) / newImgHeig
+            oldx = ((x - newx2) * ImgWidth) / newImgWidth
+            oldy = ((y - newy2) * ImgHeight) / newImgHeight
 
             ' Points outside the picture are clamped to the nearest edge pixel.
             If oldx < 0 Then oldx = 0
@@ -589,7 +586,7 @@ Partial Public Class Scan
             x = oldx
             y = oldy
         ElseIf (方向 = 1) Or (方向 = 3) Then
-            Dim oldx, oldy, newImgWeig, newImgHeig, newx2, newy2 As Integer
+            Dim oldx, oldy, newImgWidth, newImgHeight, newx2, newy2 As Integer
             If 图片起始X < 0 Then
                 newx2 = 0 - 图片起始X
             Else
@@ -600,10 +597,10 @@ Partial Public Class Scan
             Else
                 newy2 = 0 - 图片起始Y * 放大倍数 / 100
             End If
-            newImgWeig = ImgHeight * 放大倍数 / 100
-            newImgHeig = ImgWidth * 放大倍数 / 100
-            oldx = ((x - newx2) * ImgHeight) / newImgWeig
-            oldy = ((y - newy2) * ImgWidth) / newImgHeig
+            newImgWidth = ImgHeight * 放大倍数 / 100
+            newImgHeight = ImgWidth * 放大倍数 / 100
+            oldx = ((x - newx2) * ImgHeight) / newImgWidth
+            oldy = ((y - newy2) * ImgWidth) / newImgHeight
 
             If oldx < 0 Then oldx = 0
             If oldx > ImgHeight - 1 Then oldx = ImgHeight - 1

@@ -55,15 +55,13 @@ Partial Public Class Scan
         ' neither stored nor drawn.
         goflag2 = False
         If Timer3切换.Enabled = False Then
-            Dim imgptrrr As IntPtr
-            imgptrrr = imgptr
-            If imgptrrr <> Nothing Then
-                ' This bitmap wraps the camera memory rather than owning pixels. The stride
-                ' assumes rows of width*3 bytes with no padding.
+            If imgptr <> Nothing Then
+                ' The bitmap is a copy of the camera memory. The stride assumes rows of width*3
+                ' bytes with no padding.
                 If S_bm IsNot Nothing Then S_bm.Dispose()
-                S_bm = CopyBitmap24(mySecCam.width, mySecCam.height, mySecCam.width * 3, Imaging.PixelFormat.Format24bppRgb, imgptrrr)
+                S_bm = CopyBitmap24(mySecCam.width, mySecCam.height, mySecCam.width * 3, Imaging.PixelFormat.Format24bppRgb, imgptr)
                 If isJoinTakePhoto Then
-                    getbuf(secBuf, imgptrrr, mySecCam.width, mySecCam.height)
+                    getbuf(secBuf, imgptr, mySecCam.width, mySecCam.height)
                     If ComboBox颜色格式.SelectedIndex = 1 Then
                         toGray8Bit(secBuf, mySecCam.width, mySecCam.height)
                         ' An 8-bit image has one byte per pixel, so the stride is the width. It
@@ -101,7 +99,7 @@ Partial Public Class Scan
                     ' The flag is cleared and secBuf is filled before the thread starts. Later
                     ' frames then start no further threads.
                     isGetSecBmp = False
-                    getbuf(secBuf, imgptrrr, mySecCam.width, mySecCam.height)
+                    getbuf(secBuf, imgptr, mySecCam.width, mySecCam.height)
 
                     Dim mythread As New System.Threading.Thread(AddressOf SecCamTakePhoto)
                     mythread.Start()
@@ -134,7 +132,7 @@ Partial Public Class Scan
         ReDim vsBuf(ImgWidth * ImgHeight * 3)
         ' Settings are locked while shooting continuously. Nothing in this method enables them
         ' again.
-        control_disaenable()
+        control_disable()
     End Sub
 #End Region
 #Region "智能连拍，根据拍摄参数，自动进行摄像头对软件连续的触发拍摄操作"
@@ -196,7 +194,7 @@ Partial Public Class Scan
     ''' <summary>
     ''' This disables format, settings, watermark and every shooting button.
     ''' </summary>
-    Sub control_disaenable()
+    Sub control_disable()
         ComboBox主摄像头.Enabled = False
         ComboBox主头分辨率.Enabled = False
         ComboBox文件类型.Enabled = False
@@ -256,8 +254,7 @@ Partial Public Class Scan
         ' settings.
         PrintDocument1.DocumentName = imgpath
         PrintDialog1.Document = PrintDocument1
-        Dim mySandardController As New StandardPrintController '  打印不显示打印进度窗
-        PrintDocument1.PrintController = mySandardController
+        PrintDocument1.PrintController = New StandardPrintController '  打印不显示打印进度窗
         PrintDocument1.Print()
     End Sub
 #End Region
@@ -341,7 +338,6 @@ Partial Public Class Scan
         OpenFileDialog1.Multiselect = True
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
             If OpenFileDialog1.FileName <> "" Then
-                ReDim Files(OpenFileDialog1.SafeFileNames.Length)
                 Files = OpenFileDialog1.FileNames
                 FileName = OpenFileDialog1.SafeFileNames
                 Dim i As Integer
@@ -412,7 +408,6 @@ Partial Public Class Scan
         ' Multi-page mode keeps adding shots to one PDF.
         multiPDFCombine = True
         If MultiPDFDlg.Visible = False Then
-            MultiPDFDlg.Visible = True
             MultiPDFDlg.Visible = True
             MultiPDFDlg.Top = Me.Top + Panel11.Top + 30
             MultiPDFDlg.Left = Me.Left + 80

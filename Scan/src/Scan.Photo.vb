@@ -398,8 +398,8 @@ Partial Public Class Scan
                 qr.Focus()
             End If
             Try
-                Dim btmpasd As Bitmap = GenThumbnail(CAM1_img)
-                ImageList1.Images.Add(btmpasd)
+                Dim thumbBmp As Bitmap = GenThumbnail(CAM1_img)
+                ImageList1.Images.Add(thumbBmp)
                 ' The item's image index is the count before adding. It matches the image just
                 ' added only while ImageList1 and ListView1 gain entries in step.
                 ListView1.Items.Add(strFileName, ListView1.Items.Count)
@@ -464,7 +464,7 @@ Partial Public Class Scan
                 Dim zoomw As Single
                 ' The canvas side is the crop's diagonal, so the crop stays inside at any angle.
                 ' 1000 x 800 gives about 1280.6, and CInt makes a 1281 square.
-                zoomw = CSng(Math.Sqrt(Math.Pow(CDbl(bmp.Width), 2.0) + Math.Pow(CDbl(bmp.Height), 2.0)))
+                zoomw = CSng(Math.Sqrt(Math.Pow(bmp.Width, 2.0) + Math.Pow(bmp.Height, 2.0)))
                 Dim wcha As Integer
                 ' wcha and hcha centre a last_w x last_h window on the rotated canvas. With last_w
                 ' 900 and zoomw 1280.6, wcha is 190.
@@ -624,8 +624,8 @@ Partial Public Class Scan
                             qr.Focus()
                         End If
                         Try
-                            Dim btmpasd As Bitmap = GenThumbnail(bmp)
-                            ImageList1.Images.Add(btmpasd)
+                            Dim thumbBmp As Bitmap = GenThumbnail(bmp)
+                            ImageList1.Images.Add(thumbBmp)
                             ListView1.Items.Add(strFileName, ListView1.Items.Count)
                             ListView1.Items(ListView1.Items.Count - 1).Name = strFilePath
                             ListView1.Items(ListView1.Items.Count - 1).EnsureVisible()

@@ -17,7 +17,7 @@ Partial Public Class Scan
     Public Sub setConfigParameter()
 
         Dim myConfigFile As String
-        ' All settings go to MILATECSET.ini in My Documents, under section "SET".
+        ' All settings go to WHOFFICESET.ini in My Documents, under section "SET".
         myConfigFile = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + IO.Path.DirectorySeparatorChar + "WHOFFICESET.ini"
 
         WritePrivateProfileString("SET", "ImgIndex", CStr(Config.图像序号), myConfigFile)
@@ -211,7 +211,7 @@ Partial Public Class Scan
             toGray8Bit(mainBuf, 图片宽度, 图片高度)
             ' The stride equals the image width, and GDI+ requires a stride that is a multiple of
             ' 4, so 图片宽度 must stay a multiple of 4 for both 8-bit branches.
-            Dim bm As New System.Drawing.Bitmap(图片宽度, 图片高度, 图片宽度, System.Drawing.Imaging.PixelFormat.Format8bppIndexed, CType(getptr(mainBuf), System.IntPtr))
+            Dim bm As New System.Drawing.Bitmap(图片宽度, 图片高度, 图片宽度, System.Drawing.Imaging.PixelFormat.Format8bppIndexed, getptr(mainBuf))
             bm.Palette = GetPalette()
             CAM1_img = CType(bm.Clone(), Bitmap)
             bm.Dispose()
@@ -219,15 +219,14 @@ Partial Public Class Scan
             toGray8Bit(mainBuf, 图片宽度, 图片高度)
             Dim thre As Integer = otsu(mainBuf, 图片宽度, 图片高度, 0, 0, 图片宽度, 图片高度)
             toBlackWhite8Bit(mainBuf, 图片宽度, 图片高度, thre)
-            Dim bm As New System.Drawing.Bitmap(图片宽度, 图片高度, 图片宽度, System.Drawing.Imaging.PixelFormat.Format8bppIndexed, CType(getptr(mainBuf), System.IntPtr))
+            Dim bm As New System.Drawing.Bitmap(图片宽度, 图片高度, 图片宽度, System.Drawing.Imaging.PixelFormat.Format8bppIndexed, getptr(mainBuf))
             bm.Palette = GetPalette()
             CAM1_img = CType(bm.Clone(), Bitmap)
             bm.Dispose()
         ElseIf Config.isDelBackCol = True Then
             DelBackColor2(mainBuf, 图片宽度, 图片高度)
-            ' This bitmap wraps mainBuf directly with a stride of 3 bytes per pixel, so mainBuf
-            ' must stay alive and unchanged until CAM1_img is disposed.
-            CAM1_img = CopyBitmap24(图片宽度, 图片高度, 图片宽度 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, CType(getptr(mainBuf), System.IntPtr))
+            ' The bitmap is a copy of mainBuf, at 3 bytes per pixel.
+            CAM1_img = CopyBitmap24(图片宽度, 图片高度, 图片宽度 * 3, System.Drawing.Imaging.PixelFormat.Format24bppRgb, getptr(mainBuf))
             If GetBmp IsNot Nothing Then
                 GetBmp.Dispose()
             End If

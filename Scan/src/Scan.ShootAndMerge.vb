@@ -72,7 +72,7 @@ Partial Public Class Scan
         mCaptureType = CaptureType.pTimingCapture
         If isWiseShoot = False Then
             TimingShot.Show()
-            control_disaenable()
+            control_disable()
         End If
 
     End Sub
@@ -106,7 +106,7 @@ Partial Public Class Scan
     Public Sub 身份证合并拍照(ByVal bm As Bitmap)
         Dim g As Graphics
         If takePhotoCount = 1 Then
-            If oneBmp Is Nothing = False Then
+            If oneBmp IsNot Nothing Then
                 oneBmp.Dispose()
             End If
             oneBmp = New Bitmap(bm.Width, bm.Height)
@@ -114,7 +114,7 @@ Partial Public Class Scan
             g.DrawImage(bm, 0, 0)
             g.Dispose()
 
-            If backGroupBmp Is Nothing = False Then
+            If backGroupBmp IsNot Nothing Then
                 backGroupBmp.Dispose()
             End If
 
@@ -137,7 +137,7 @@ Partial Public Class Scan
             drawBrush.Dispose()
             IdCardDlg.PictureBox2.BackgroundImage = bmpTmp
         ElseIf takePhotoCount = 2 Then
-            If twoBmp Is Nothing = False Then
+            If twoBmp IsNot Nothing Then
                 twoBmp.Dispose()
             End If
 
@@ -200,7 +200,7 @@ Partial Public Class Scan
         ' shot 2 and never reaches 3. When mergeCount is 4, shots 1 to 3 are only stored.
         takePhotoCount = takePhotoCount + 1
         If takePhotoCount = 1 Then
-            If oneBmp Is Nothing = False Then
+            If oneBmp IsNot Nothing Then
                 oneBmp.Dispose()
             End If
             oneBmp = New Bitmap(bm.Width, bm.Height)
@@ -208,7 +208,7 @@ Partial Public Class Scan
             g.DrawImage(bm, 0, 0)
             g.Dispose()
 
-            If backGroupBmp Is Nothing = False Then
+            If backGroupBmp IsNot Nothing Then
                 backGroupBmp.Dispose()
             End If
             backGroupBmp = New Bitmap(bm.Width \ 4, bm.Height \ 4)
@@ -220,7 +220,7 @@ Partial Public Class Scan
             ImagesJoin.Label1.Text = "1"
         ElseIf takePhotoCount = 2 Then
 
-            If twoBmp Is Nothing = False Then
+            If twoBmp IsNot Nothing Then
                 twoBmp.Dispose()
             End If
             twoBmp = New Bitmap(bm.Width, bm.Height)
@@ -228,7 +228,7 @@ Partial Public Class Scan
             g.DrawImage(bm, 0, 0)
             g.Dispose()
 
-            If backGroupBmp Is Nothing = False Then
+            If backGroupBmp IsNot Nothing Then
                 backGroupBmp.Dispose()
             End If
             backGroupBmp = New Bitmap(bm.Width \ 4, bm.Height \ 4)
@@ -247,7 +247,7 @@ Partial Public Class Scan
             End If
 
         ElseIf takePhotoCount = 3 Then
-            If threeBmp Is Nothing = False Then
+            If threeBmp IsNot Nothing Then
                 threeBmp.Dispose()
             End If
             threeBmp = New Bitmap(bm.Width, bm.Height)
@@ -255,7 +255,7 @@ Partial Public Class Scan
             g.DrawImage(bm, 0, 0)
             g.Dispose()
 
-            If backGroupBmp Is Nothing = False Then
+            If backGroupBmp IsNot Nothing Then
                 backGroupBmp.Dispose()
             End If
             backGroupBmp = New Bitmap(bm.Width \ 4, bm.Height \ 4)
@@ -267,7 +267,7 @@ Partial Public Class Scan
             ImagesJoin.Label1.Text = "3"
 
         ElseIf takePhotoCount = 4 Then
-            If fourBmp Is Nothing = False Then
+            If fourBmp IsNot Nothing Then
                 fourBmp.Dispose()
             End If
             fourBmp = New Bitmap(bm.Width, bm.Height)
@@ -276,7 +276,7 @@ Partial Public Class Scan
             g.Dispose()
 
 
-            If backGroupBmp Is Nothing = False Then
+            If backGroupBmp IsNot Nothing Then
                 backGroupBmp.Dispose()
             End If
             backGroupBmp = New Bitmap(bm.Width \ 4, bm.Height \ 4)
@@ -338,7 +338,7 @@ Partial Public Class Scan
             FileName = Format(Now, "yyyyMMddHHmmss")
         End If
 
-        If myBmp Is Nothing = False Then
+        If myBmp IsNot Nothing Then
             myBmp.SetResolution(h_dpi, h_dpi)
         End If
 
@@ -358,7 +358,7 @@ Partial Public Class Scan
             End If
         Next varCodecinfo
 
-        If strFile = "" = False Or varEncoder Is Nothing = False Then
+        If strFile <> "" Or varEncoder IsNot Nothing Then
             myBmp.SetResolution(h_dpi, h_dpi)
             myBmp.Save(strFile, varEncoder, eps)
         End If
@@ -380,10 +380,10 @@ Partial Public Class Scan
         myBmp.Dispose()
 
         '释放拍照图片
-        If oneBmp Is Nothing = False Then
+        If oneBmp IsNot Nothing Then
             oneBmp.Dispose()
         End If
-        If twoBmp Is Nothing = False Then
+        If twoBmp IsNot Nothing Then
             twoBmp.Dispose()
         End If
 
@@ -546,7 +546,7 @@ Partial Public Class Scan
 
         ' Resolution is set before multiPDFpPro so the PDF step receives the DPI. The PDF branch
         ' below relies on this setting too.
-        If myBmp Is Nothing = False Then
+        If myBmp IsNot Nothing Then
             myBmp.SetResolution(h_dpi, h_dpi)
         End If
 
@@ -558,17 +558,17 @@ Partial Public Class Scan
         If CheckBox保留素材.Checked = False And multiPDFCombine = True Then
             myBmp.Dispose()
 
-            If oneBmp Is Nothing = False Then
+            If oneBmp IsNot Nothing Then
                 oneBmp.Dispose()
             End If
-            If twoBmp Is Nothing = False Then
+            If twoBmp IsNot Nothing Then
                 twoBmp.Dispose()
             End If
 
-            If threeBmp Is Nothing = False Then
+            If threeBmp IsNot Nothing Then
                 threeBmp.Dispose()
             End If
-            If fourBmp Is Nothing = False Then
+            If fourBmp IsNot Nothing Then
                 fourBmp.Dispose()
             End If
 
@@ -595,7 +595,7 @@ Partial Public Class Scan
                 End If
             Next varCodecinfo
 
-            If strFile = "" = False Or varEncoder Is Nothing = False Then
+            If strFile <> "" Or varEncoder IsNot Nothing Then
                 myBmp.SetResolution(h_dpi, h_dpi)
                 myBmp.Save(strFile, varEncoder, eps)
             End If
@@ -655,17 +655,17 @@ Partial Public Class Scan
         myBmp.Dispose()
 
         '释放拍照图片
-        If oneBmp Is Nothing = False Then
+        If oneBmp IsNot Nothing Then
             oneBmp.Dispose()
         End If
-        If twoBmp Is Nothing = False Then
+        If twoBmp IsNot Nothing Then
             twoBmp.Dispose()
         End If
 
-        If threeBmp Is Nothing = False Then
+        If threeBmp IsNot Nothing Then
             threeBmp.Dispose()
         End If
-        If fourBmp Is Nothing = False Then
+        If fourBmp IsNot Nothing Then
             fourBmp.Dispose()
         End If
         UpdateSuffix()
@@ -721,17 +721,17 @@ Partial Public Class Scan
             Button主头拍照.Text = "拍照"
 
             ' Turning merging off drops any stored shots.
-            If oneBmp Is Nothing = False Then
+            If oneBmp IsNot Nothing Then
                 oneBmp.Dispose()
             End If
-            If twoBmp Is Nothing = False Then
+            If twoBmp IsNot Nothing Then
                 twoBmp.Dispose()
             End If
 
-            If threeBmp Is Nothing = False Then
+            If threeBmp IsNot Nothing Then
                 threeBmp.Dispose()
             End If
-            If fourBmp Is Nothing = False Then
+            If fourBmp IsNot Nothing Then
                 fourBmp.Dispose()
             End If
 

@@ -30,7 +30,7 @@ Partial Public Class Scan
     Dim 翻转角度 As Integer
     Dim secBuf() As Byte
     Public isWiseShoot As Boolean
-    Dim xxxbuf(39) As Integer
+    Dim wiseShootCorners(39) As Integer
     '大图片拍摄，需要小图片辅助
 
     Private Function GetCamPixHeights(ByVal id As Integer, ByVal format As Integer) As Integer()
@@ -456,10 +456,10 @@ Partial Public Class Scan
             If isWiseShoot = True Then
                 ' Only the first two sets are kept for wise shooting.
                 For j As Integer = 0 To 1
-                    xxxbuf(j * 4) = w - return_val2(j * 4) * 裁边间隔
-                    xxxbuf(j * 4 + 1) = return_val2(j * 4 + 1) * 裁边间隔
-                    xxxbuf(j * 4 + 2) = w - return_val2(j * 4 + 2) * 裁边间隔
-                    xxxbuf(j * 4 + 3) = return_val2(j * 4 + 3) * 裁边间隔
+                    wiseShootCorners(j * 4) = w - return_val2(j * 4) * 裁边间隔
+                    wiseShootCorners(j * 4 + 1) = return_val2(j * 4 + 1) * 裁边间隔
+                    wiseShootCorners(j * 4 + 2) = w - return_val2(j * 4 + 2) * 裁边间隔
+                    wiseShootCorners(j * 4 + 3) = return_val2(j * 4 + 3) * 裁边间隔
                 Next
             End If
 
@@ -492,62 +492,62 @@ Partial Public Class Scan
     ''' last_w/last_h.
     ''' </summary>
     Private Sub getCutParameter(ByVal buf() As Integer, ByVal num As Integer)
-        Dim tt As Integer = 0
-        Dim x_s, ti__, tii As Integer
-        Dim temp_player As Integer
+        Dim blockStart As Integer = 0
+        Dim dy, idx, dx As Integer
+        Dim extreme As Integer
         If num = 1 Then
-            tt = 0
+            blockStart = 0
         End If
         If num = 2 Then
-            tt = 8
+            blockStart = 8
         End If
         If num = 3 Then
-            tt = 16
+            blockStart = 16
         End If
         If num = 4 Then
-            tt = 24
+            blockStart = 24
         End If
         If num = 5 Then
-            tt = 32
+            blockStart = 32
         End If
 
-        temp_player = buf(0 + tt)
+        extreme = buf(0 + blockStart)
         ' Even offsets are x values. The first comparison is against itself, so x_min is always
         ' set.
-        For ti__ = 0 + tt To 7 + tt Step 2
-            If temp_player >= buf(ti__) Then
-                temp_player = buf(ti__)
-                x_min = temp_player
+        For idx = 0 + blockStart To 7 + blockStart Step 2
+            If extreme >= buf(idx) Then
+                extreme = buf(idx)
+                x_min = extreme
             End If
-        Next ti__
-        temp_player = buf(0 + tt)
-        For ti__ = 0 + tt To 7 + tt Step 2
-            If temp_player <= buf(ti__) Then
-                temp_player = buf(ti__)
-                x_max = temp_player
+        Next idx
+        extreme = buf(0 + blockStart)
+        For idx = 0 + blockStart To 7 + blockStart Step 2
+            If extreme <= buf(idx) Then
+                extreme = buf(idx)
+                x_max = extreme
             End If
-        Next ti__
+        Next idx
         ' Odd offsets are y values.
-        temp_player = buf(1 + tt)
-        For ti__ = 1 + tt To 7 + tt Step 2
-            If temp_player >= buf(ti__) Then
-                temp_player = buf(ti__)
-                y_min = temp_player
+        extreme = buf(1 + blockStart)
+        For idx = 1 + blockStart To 7 + blockStart Step 2
+            If extreme >= buf(idx) Then
+                extreme = buf(idx)
+                y_min = extreme
             End If
-        Next ti__
-        temp_player = buf(1 + tt)
-        For ti__ = 1 + tt To 7 + tt Step 2
-            If temp_player <= buf(ti__) Then
-                temp_player = buf(ti__)
-                y_max = temp_player
+        Next idx
+        extreme = buf(1 + blockStart)
+        For idx = 1 + blockStart To 7 + blockStart Step 2
+            If extreme <= buf(idx) Then
+                extreme = buf(idx)
+                y_max = extreme
             End If
-        Next ti__
+        Next idx
         ' The slope runs from the first point to the second. For example, a y difference of 10
         ' over an x difference of 100 gives atan(0.1) times 180/3.14, about 5.7 degrees. Equal x
         ' values make the ratio infinite and the angle 90.
-        x_s = buf(1 + tt) - buf(3 + tt)
-        tii = buf(2 + tt) - buf(0 + tt)
-        角度 = Math.Atan(x_s / tii)
+        dy = buf(1 + blockStart) - buf(3 + blockStart)
+        dx = buf(2 + blockStart) - buf(0 + blockStart)
+        角度 = Math.Atan(dy / dx)
         角度 = 角度 * 180 / 3.14
 
         ' Above 45 degrees the page lies on its side, so width and height swap and the angle is
@@ -555,11 +555,11 @@ Partial Public Class Scan
         If 角度 > 45 Then
             ' Side lengths come from pVal, not buf: from point 0 to point 1, and from point 0 to
             ' point 3. The Double results are rounded into Integer fields.
-            last_h = Math.Sqrt(Math.Pow(Math.Abs(pVal(3 + tt) - pVal(1 + tt)), 2) + Math.Pow(Math.Abs(pVal(2 + tt) - pVal(0 + tt)), 2))
-            last_w = Math.Sqrt(Math.Pow(Math.Abs(pVal(7 + tt) - pVal(1 + tt)), 2) + Math.Pow(Math.Abs(pVal(6 + tt) - pVal(0 + tt)), 2))
+            last_h = Math.Sqrt(Math.Pow(Math.Abs(pVal(3 + blockStart) - pVal(1 + blockStart)), 2) + Math.Pow(Math.Abs(pVal(2 + blockStart) - pVal(0 + blockStart)), 2))
+            last_w = Math.Sqrt(Math.Pow(Math.Abs(pVal(7 + blockStart) - pVal(1 + blockStart)), 2) + Math.Pow(Math.Abs(pVal(6 + blockStart) - pVal(0 + blockStart)), 2))
         Else
-            last_w = Math.Sqrt(Math.Pow(Math.Abs(pVal(3 + tt) - pVal(1 + tt)), 2) + Math.Pow(Math.Abs(pVal(2 + tt) - pVal(0 + tt)), 2))
-            last_h = Math.Sqrt(Math.Pow(Math.Abs(pVal(7 + tt) - pVal(1 + tt)), 2) + Math.Pow(Math.Abs(pVal(6 + tt) - pVal(0 + tt)), 2))
+            last_w = Math.Sqrt(Math.Pow(Math.Abs(pVal(3 + blockStart) - pVal(1 + blockStart)), 2) + Math.Pow(Math.Abs(pVal(2 + blockStart) - pVal(0 + blockStart)), 2))
+            last_h = Math.Sqrt(Math.Pow(Math.Abs(pVal(7 + blockStart) - pVal(1 + blockStart)), 2) + Math.Pow(Math.Abs(pVal(6 + blockStart) - pVal(0 + blockStart)), 2))
         End If
 
         If 角度 > 45 Then

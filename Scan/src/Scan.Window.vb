@@ -69,7 +69,7 @@ Partial Public Class Scan
         Dim frameNumber As Integer = 0
         ' Any exception, including an unreadable image, ends in Return False; the caller reports it.
         Try
-            Dim tiffCodecInfo As ImageCodecInfo = getCodecForstring()
+            Dim tiffCodecInfo As ImageCodecInfo = getCodecForTiff()
             ' A single image is saved with only LZW compression and no SaveFlag, because there are
             ' no pages to append.
             If pathList.Count = 1 Then
@@ -94,7 +94,7 @@ Partial Public Class Scan
                     myEncoderParameters.Param(0) = New EncoderParameter(Encoder.SaveFlag, EncoderValue.MultiFrame)
                     myEncoderParameters.Param(1) = New EncoderParameter(Encoder.SaveFlag, EncoderValue.FrameDimensionPage)
                     Using nextpage As Bitmap = Image.FromFile(pathList(frameNumber))
-                        img1.SaveAdd(CType(nextpage, Image), myEncoderParameters)
+                        img1.SaveAdd(nextpage, myEncoderParameters)
                     End Using
                 Next
                 ' The Flush call writes the finished multipage file. Without it, the pages
@@ -111,19 +111,19 @@ Partial Public Class Scan
 
     End Function
     'TIFF编码图像格式
-    Function getCodecForstring() As ImageCodecInfo
+    Function getCodecForTiff() As ImageCodecInfo
 
         Dim codecInfo As ImageCodecInfo
         Dim encoders As ImageCodecInfo()
         encoders = ImageCodecInfo.GetImageEncoders()
 
         ' Find the TIFF codec
-        getCodecForstring = Nothing
+        getCodecForTiff = Nothing
         ' The loop keeps the last encoder whose MIME type is image/tiff. The result is Nothing if
         ' none exists.
         For Each codecInfo In encoders
             If codecInfo.MimeType = "image/tiff" Then
-                getCodecForstring = codecInfo
+                getCodecForTiff = codecInfo
             End If
         Next
 
@@ -426,10 +426,10 @@ Partial Public Class Scan
 
     '识别身份证之后，再键拍摄，识别窗体不关闭，先激活主窗体时拍照
     Private Sub Scan_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        ' F12 or Enter (13) takes a shot. Mono: the Enter that ends a rename comes here too (its
+        ' F12 or Enter takes a shot. Mono: the Enter that ends a rename comes here too (its
         ' label editor is a managed TextBox), and takes none.
         If ListView1.LabelEdit Then Return
-        If e.KeyValue = Keys.F12 Or e.KeyValue = 13 Then
+        If e.KeyValue = Keys.F12 Or e.KeyValue = Keys.Enter Then
             If JoinInMainCam = True Then
                 SuitableSize()
             End If
@@ -571,8 +571,6 @@ Partial Public Class Scan
         ComboBox主摄像头.Items.Clear()
 
         ComboBox副摄像头.Items.Clear()
-
-        Dim cpaNameGbk(7) As Byte
         ' The buffer has 2049 elements because VB array bounds are inclusive, while 2048 is passed
         ' as its size. The bytes are decoded as gb2312.
         Dim cpaName(2048) As Byte
@@ -757,7 +755,6 @@ Partial Public Class Scan
                     ComboBox主摄像头.Items.Clear()
                     ComboBox副摄像头.Items.Clear()
                     Dim i As Integer
-                    Dim cpaNameGbk(7) As Byte
 
                     Dim cpaName(2048) As Byte
                     For i = 0 To camNum - 1
@@ -796,7 +793,7 @@ Partial Public Class Scan
         Dim min_tmp As Integer
         Dim max_tmp As Integer
         Dim step_tmp As Integer
-        Dim defaule_tmp As Integer
+        Dim flags_tmp As Integer
         Dim cur_data As Integer
 
         '获取亮度控件值和默认值
@@ -810,7 +807,7 @@ Partial Public Class Scan
             TrackBar亮度.Value = Config.亮度值
             Label亮度.Text = Config.亮度值
         Else
-            CAM_ProGetA(0, min_tmp, max_tmp, step_tmp, 亮度默认值, defaule_tmp, cur_data)
+            CAM_ProGetA(0, min_tmp, max_tmp, step_tmp, 亮度默认值, flags_tmp, cur_data)
 
             TrackBar亮度.Minimum = min_tmp
             TrackBar亮度.Maximum = max_tmp

@@ -39,7 +39,7 @@ Public Class WiseShoot
                 Me.CheckBox1.Checked = True
             Else
                 '手动曝光
-                Dim i As Integer = Scan.CAM_CtlSetA(4, Scan.Config.曝光值, 0)
+                Scan.CAM_CtlSetA(4, Scan.Config.曝光值, 0)
                 Me.TrackBar1.Minimum = Scan.曝光最小值
                 Me.TrackBar1.Maximum = Scan.曝光最大值
                 Me.TrackBar1.Value = Scan.Config.曝光值
@@ -71,8 +71,6 @@ Public Class WiseShoot
     End Sub
 
     Private Sub Button停止_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button停止.Click
-        Scan.startWiseShoot = False
-
         If isStop = True Then
             isStop = False
             Me.Button暂停.Text = "暂停"
@@ -153,7 +151,7 @@ Public Class WiseShoot
     Private Sub TrackBar1_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrackBar1.Scroll
         '先检查是否打开主摄像头
         If Scan.isOpenMainCam = True Then
-            Dim i As Integer = Scan.CAM_CtlSetA(4, Me.TrackBar1.Value, 0)
+            Scan.CAM_CtlSetA(4, Me.TrackBar1.Value, 0)
             Me.Label9.Text = Me.TrackBar1.Value
             ' Saved in Config so the next Load restores this exposure, and mirrored to the main
             ' window's slider and label.
